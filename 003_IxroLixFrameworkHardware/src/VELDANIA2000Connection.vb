@@ -271,6 +271,8 @@ Public Class VELDANIA2000Connection
 
         ' Start the timeout timer if auto-detection is enabled
         If UseAutoDetection Then
+            ' Ask the amplifier for its broadcast ID; its "L" reply completes the detection.
+            m_RS232.SendData(GenerateBroadcastMessageFrame("L"))
             ' If no L reply from an address in 0x40–0x4F arrives within Timeout seconds,
             ' m_TimeoutTimer_Elapsed raises ConnectionTimeout. When DisconnectOnTimeout is
             ' True it also closes the port.
@@ -1710,7 +1712,7 @@ Public Class VELDANIA2000Connection
 
             End If
 
-            RaiseEvent LEDStatusUpdate(Me, New LEDStatusEventArgs(OperateLedStatus, StandbyLedStatus, PLateHV1LedStatus, PlateHV2LedStatus, IGLedStatus, AlarmLedStatus))
+            RaiseEvent LEDStatusUpdate(Me, New LEDStatusEventArgs(AlarmLedStatus, PLateHV1LedStatus, StandbyLedStatus, OperateLedStatus, IGLedStatus, PlateHV2LedStatus))
         End If
 
     End Sub
