@@ -2,7 +2,7 @@ Imports System.Text
 Imports System.Security.Principal
 Imports System.Security.Cryptography
 Imports System.Threading
-Imports System.Web
+Imports HttpUtility = System.Web.HttpUtility
 
 ''' <summary>
 ''' Formats an exception chain and details of the running process into a report. It holds no state.

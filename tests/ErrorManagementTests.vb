@@ -1,0 +1,44 @@
+Imports System.Windows.Forms
+Imports IxroLix.Framework.ErrorManagement
+Imports Xunit
+
+Public Class ErrorManagementTests
+
+    ''' <summary>Raises Ex on the UI thread and gives the captions of the windows that it opened.</summary>
+    Private Shared Function RaiseOnUIThread(ByVal Ex As Exception) As List(Of String)
+        Dim Shown As New List(Of String)
+        Using Closer As New Timer With {.Interval = 300}
+            AddHandler Closer.Tick, Sub(s, e)
+                                        For Each OpenForm As Form In Application.OpenForms.Cast(Of Form).ToList
+                                            Shown.Add(OpenForm.Text)
+                                            OpenForm.Close()
+                                        Next
+                                    End Sub
+            Closer.Start()
+            Try
+                Application.OnThreadException(Ex)
+            Catch Unhandled As Exception
+                Shown.Add("unhandled: " & Unhandled.GetType.Name)
+            End Try
+        End Using
+        Return Shown
+    End Function
+
+    <Fact>
+    Public Sub HookedHandlerReportsTheErrorAndUnhookDetachesIt()
+        Dim Ex As New InvalidOperationException("boom at the amplifier")
+        GlobalHandlers.HookErrorHandling("support@director.example", "1.2.3.4", "VELDANIA Director")
+        Dim Shown As List(Of String) = RaiseOnUIThread(Ex)
+        GlobalHandlers.UnhookErrorHandling()
+        Dim ShownAfter As List(Of String) = RaiseOnUIThread(Ex)
+        Assert.Equal(New String() {"VELDANIA Director"}, Shown)
+        Assert.Empty(ShownAfter)
+
+        Dim Report As String = GlobalHandlers.GetReport(Ex)
+        Assert.Contains("boom at the amplifier", Report)
+        Assert.Contains("VELDANIA Director", Report)
+        Assert.Contains("support@director.example", Report)
+        Assert.Contains(ExceptionFormatter.GetCrashHash(Ex), Report)
+    End Sub
+
+End Class
