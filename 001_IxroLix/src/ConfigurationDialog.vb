@@ -58,14 +58,14 @@ Public Class ConfigurationDialog
 		' VELDANIA Config
 
 		cboCOMPort.SelectedItem = SystemConfiguration.Instance.VELDANIAConfiguration.VELDANIA2000COMPort
-		' These texts must match the ones added in the constructor exactly. DTR maps to PTT and
-		' RTS maps to Amplifier. Any other value leaves nothing selected.
+		' These texts must match the ones added in the constructor exactly. Any other value leaves
+		' nothing selected.
 		Select Case SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism
-			Case Framework.Hardware.RemotePowerOnSystem.PTT
+			Case Framework.Hardware.RemotePowerOnSystem.DTR
 				cboPowerOnMechanism.SelectedItem = "DTR ON"
-			Case Framework.Hardware.RemotePowerOnSystem.Amplifier
+			Case Framework.Hardware.RemotePowerOnSystem.RTS
 				cboPowerOnMechanism.SelectedItem = "RTS ON"
-			Case Framework.Hardware.RemotePowerOnSystem.Both
+			Case Framework.Hardware.RemotePowerOnSystem.RTSandDTR
 				cboPowerOnMechanism.SelectedItem = "DTR & RTS ON"
 		End Select
 		chkRemotePowerOnEnabled.Checked = SystemConfiguration.Instance.VELDANIAConfiguration.SupportsRemotePowerOn
@@ -152,11 +152,11 @@ Public Class ConfigurationDialog
 			Dim selecteditem As String = cboPowerOnMechanism.SelectedItem.ToString
 			Select Case selecteditem
 				Case "DTR ON"
-					SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism = Framework.Hardware.RemotePowerOnSystem.PTT
+					SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism = Framework.Hardware.RemotePowerOnSystem.DTR
 				Case "RTS ON"
-					SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism = Framework.Hardware.RemotePowerOnSystem.Amplifier
+					SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism = Framework.Hardware.RemotePowerOnSystem.RTS
 				Case "DTR & RTS ON"
-					SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism = Framework.Hardware.RemotePowerOnSystem.Both
+					SystemConfiguration.Instance.VELDANIAConfiguration.RemotePowerOnMechanism = Framework.Hardware.RemotePowerOnSystem.RTSandDTR
 			End Select
 		End If
 

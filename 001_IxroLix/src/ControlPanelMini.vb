@@ -37,9 +37,18 @@ Partial Public Class ControlPanelMini
         End If
         ' The window position tracked through Move is written to configuration. It is read back
         ' the next time the panel opens.
-        SystemConfiguration.Instance.VELDANIAConfiguration.MiniControlPanelLocationX = m_CurrentLocation.X
-        SystemConfiguration.Instance.VELDANIAConfiguration.MiniControlPanelLocationY = m_CurrentLocation.Y
+        If TypeOf Me Is ControlPanelLarge Then
+            SystemConfiguration.Instance.VELDANIAConfiguration.LargeControlPanelLocationX = m_CurrentLocation.X
+            SystemConfiguration.Instance.VELDANIAConfiguration.LargeControlPanelLocationY = m_CurrentLocation.Y
+        Else
+            SystemConfiguration.Instance.VELDANIAConfiguration.MiniControlPanelLocationX = m_CurrentLocation.X
+            SystemConfiguration.Instance.VELDANIAConfiguration.MiniControlPanelLocationY = m_CurrentLocation.Y
+        End If
         SystemConfiguration.Instance.VELDANIAConfiguration.Save()
+    End Sub
+
+    Private Sub MainForm_Move(ByVal sender As Object, ByVal e As System.EventArgs)
+        m_CurrentLocation = Location
     End Sub
 
     Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -61,50 +70,50 @@ Partial Public Class ControlPanelMini
         m_DisplayLine4Index = MatrixControl.AddTextItem(m_StateManager.State.DisplayLine4, New Point(0, 24), ItemDirection.Right, ItemSpeed.Idle)
 
         ':: POPULATE METRIC SUBMENUS
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Bias", MeasurementMetricType.BiasMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "DC Input", MeasurementMetricType.DCInputVoltageMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Drive", MeasurementMetricType.DriveMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Frequency", MeasurementMetricType.FrequencyMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Forward Power", MeasurementMetricType.ForwardPEPMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Filament Voltage", MeasurementMetricType.FilamentVoltageMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Power Gain", MeasurementMetricType.PowerGainMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "HV", MeasurementMetricType.HVMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "IF Front Tube", MeasurementMetricType.IFFrontTubeMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "IF Rear Tube", MeasurementMetricType.IFRearTubeMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Grid Current", MeasurementMetricType.GridCurrentMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Plate Current", MeasurementMetricType.PlateCurrentMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Screen Current", MeasurementMetricType.ScreenCurrentMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Mains Voltage", MeasurementMetricType.MainsVoltageMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Plate RF Voltage", MeasurementMetricType.PlateRFVoltageMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Reflected Power", MeasurementMetricType.ReflectedPowerMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Screen Voltage", MeasurementMetricType.ScreenVoltageMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Front Tube Temp", MeasurementMetricType.FrontTubeTemperatureMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Rear Tube Temp", MeasurementMetricType.RearTubeTemperatureMetric, AddressOf MetricAHandler)
-        AddMetricContextMenuItem(MetricAToolStripMenuItem, "VSWR", MeasurementMetricType.VSWRMetric, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Bias", MeasurementMetricType.Bias, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "DC Input", MeasurementMetricType.DCInput, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Drive", MeasurementMetricType.Drive, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Frequency", MeasurementMetricType.Frequency, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Forward Power", MeasurementMetricType.ForwardPower, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Filament Voltage", MeasurementMetricType.FilamentVoltage, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Power Gain", MeasurementMetricType.PowerGain, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "HV", MeasurementMetricType.HV, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "IF Front Tube", MeasurementMetricType.IFFrontTube, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "IF Rear Tube", MeasurementMetricType.IFRearTube, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Grid Current", MeasurementMetricType.GridCurrent, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Plate Current", MeasurementMetricType.PlateCurrent, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Screen Current", MeasurementMetricType.ScreenCurrent, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Mains Voltage", MeasurementMetricType.MainsVoltage, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Plate RF Voltage", MeasurementMetricType.PlateRFVoltage, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Reflected Power", MeasurementMetricType.ReflectedPower, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Screen Voltage", MeasurementMetricType.ScreenVoltage, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Front Tube Temp", MeasurementMetricType.FrontTubeTemp, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "Rear Tube Temp", MeasurementMetricType.RearTubeTemp, AddressOf MetricAHandler)
+        AddMetricContextMenuItem(MetricAToolStripMenuItem, "VSWR", MeasurementMetricType.VSWR, AddressOf MetricAHandler)
         ' Bias is checked to match the default that StartMeasurement falls back to. RefreshStatus
         ' below replaces it with the state manager's metric.
         CType(MetricAToolStripMenuItem.DropDownItems.Item("Bias"), ToolStripMenuItem).Checked = True
 
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Bias", MeasurementMetricType.BiasMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "DC Input", MeasurementMetricType.DCInputVoltageMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Drive", MeasurementMetricType.DriveMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Frequency", MeasurementMetricType.FrequencyMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Forward Power", MeasurementMetricType.ForwardPEPMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Filament Voltage", MeasurementMetricType.FilamentVoltageMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Power Gain", MeasurementMetricType.PowerGainMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "HV", MeasurementMetricType.HVMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "IF Front Tube", MeasurementMetricType.IFFrontTubeMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "IF Rear Tube", MeasurementMetricType.IFRearTubeMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Grid Current", MeasurementMetricType.GridCurrentMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Plate Current", MeasurementMetricType.PlateCurrentMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Screen Current", MeasurementMetricType.ScreenCurrentMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Mains Voltage", MeasurementMetricType.MainsVoltageMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Plate RF Voltage", MeasurementMetricType.PlateRFVoltageMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Reflected Power", MeasurementMetricType.ReflectedPowerMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Screen Voltage", MeasurementMetricType.ScreenVoltageMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Front Tube Temp", MeasurementMetricType.FrontTubeTemperatureMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Rear Tube Temp", MeasurementMetricType.RearTubeTemperatureMetric, AddressOf MetricBHandler)
-        AddMetricContextMenuItem(MetricBToolStripMenuItem, "VSWR", MeasurementMetricType.VSWRMetric, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Bias", MeasurementMetricType.Bias, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "DC Input", MeasurementMetricType.DCInput, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Drive", MeasurementMetricType.Drive, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Frequency", MeasurementMetricType.Frequency, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Forward Power", MeasurementMetricType.ForwardPower, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Filament Voltage", MeasurementMetricType.FilamentVoltage, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Power Gain", MeasurementMetricType.PowerGain, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "HV", MeasurementMetricType.HV, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "IF Front Tube", MeasurementMetricType.IFFrontTube, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "IF Rear Tube", MeasurementMetricType.IFRearTube, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Grid Current", MeasurementMetricType.GridCurrent, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Plate Current", MeasurementMetricType.PlateCurrent, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Screen Current", MeasurementMetricType.ScreenCurrent, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Mains Voltage", MeasurementMetricType.MainsVoltage, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Plate RF Voltage", MeasurementMetricType.PlateRFVoltage, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Reflected Power", MeasurementMetricType.ReflectedPower, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Screen Voltage", MeasurementMetricType.ScreenVoltage, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Front Tube Temp", MeasurementMetricType.FrontTubeTemp, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "Rear Tube Temp", MeasurementMetricType.RearTubeTemp, AddressOf MetricBHandler)
+        AddMetricContextMenuItem(MetricBToolStripMenuItem, "VSWR", MeasurementMetricType.VSWR, AddressOf MetricBHandler)
         CType(MetricBToolStripMenuItem.DropDownItems.Item("Bias"), ToolStripMenuItem).Checked = True
 
         ' This single-line If/Else changes nothing when CanConnect is true and the COM port is
@@ -143,45 +152,45 @@ Partial Public Class ControlPanelMini
         ':: SET ITEM TO BE CHECKED
         Item = Nothing
         Select Case Metric
-            Case MeasurementMetricType.BiasMetric
+            Case MeasurementMetricType.Bias
                 Item = CType(MenuParent.DropDownItems.Item("Bias"), ToolStripMenuItem)
-            Case MeasurementMetricType.DCInputVoltageMetric
+            Case MeasurementMetricType.DCInput
                 Item = CType(MenuParent.DropDownItems.Item("DC Input"), ToolStripMenuItem)
-            Case MeasurementMetricType.DriveMetric
+            Case MeasurementMetricType.Drive
                 Item = CType(MenuParent.DropDownItems.Item("Drive"), ToolStripMenuItem)
-            Case MeasurementMetricType.FrequencyMetric
+            Case MeasurementMetricType.Frequency
                 Item = CType(MenuParent.DropDownItems.Item("Frequency"), ToolStripMenuItem)
-            Case MeasurementMetricType.ForwardPEPMetric
+            Case MeasurementMetricType.ForwardPower
                 Item = CType(MenuParent.DropDownItems.Item("Forward Power"), ToolStripMenuItem)
-            Case MeasurementMetricType.FilamentVoltageMetric
+            Case MeasurementMetricType.FilamentVoltage
                 Item = CType(MenuParent.DropDownItems.Item("Filament Voltage"), ToolStripMenuItem)
-            Case MeasurementMetricType.PowerGainMetric
+            Case MeasurementMetricType.PowerGain
                 Item = CType(MenuParent.DropDownItems.Item("Power Gain"), ToolStripMenuItem)
-            Case MeasurementMetricType.HVMetric
+            Case MeasurementMetricType.HV
                 Item = CType(MenuParent.DropDownItems.Item("HV"), ToolStripMenuItem)
-            Case MeasurementMetricType.IFFrontTubeMetric
+            Case MeasurementMetricType.IFFrontTube
                 Item = CType(MenuParent.DropDownItems.Item("IF Front Tube"), ToolStripMenuItem)
-            Case MeasurementMetricType.IFRearTubeMetric
+            Case MeasurementMetricType.IFRearTube
                 Item = CType(MenuParent.DropDownItems.Item("IF Rear Tube"), ToolStripMenuItem)
-            Case MeasurementMetricType.GridCurrentMetric
+            Case MeasurementMetricType.GridCurrent
                 Item = CType(MenuParent.DropDownItems.Item("Grid Current"), ToolStripMenuItem)
-            Case MeasurementMetricType.PlateCurrentMetric
+            Case MeasurementMetricType.PlateCurrent
                 Item = CType(MenuParent.DropDownItems.Item("Plate Current"), ToolStripMenuItem)
-            Case MeasurementMetricType.ScreenCurrentMetric
+            Case MeasurementMetricType.ScreenCurrent
                 Item = CType(MenuParent.DropDownItems.Item("Screen Current"), ToolStripMenuItem)
-            Case MeasurementMetricType.MainsVoltageMetric
+            Case MeasurementMetricType.MainsVoltage
                 Item = CType(MenuParent.DropDownItems.Item("Mains Voltage"), ToolStripMenuItem)
-            Case MeasurementMetricType.PlateRFVoltageMetric
+            Case MeasurementMetricType.PlateRFVoltage
                 Item = CType(MenuParent.DropDownItems.Item("Plate RF Voltage"), ToolStripMenuItem)
-            Case MeasurementMetricType.ReflectedPowerMetric
+            Case MeasurementMetricType.ReflectedPower
                 Item = CType(MenuParent.DropDownItems.Item("Reflected Power"), ToolStripMenuItem)
-            Case MeasurementMetricType.ScreenVoltageMetric
+            Case MeasurementMetricType.ScreenVoltage
                 Item = CType(MenuParent.DropDownItems.Item("Screen Voltage"), ToolStripMenuItem)
-            Case MeasurementMetricType.FrontTubeTemperatureMetric
+            Case MeasurementMetricType.FrontTubeTemp
                 Item = CType(MenuParent.DropDownItems.Item("Front Tube Temp"), ToolStripMenuItem)
-            Case MeasurementMetricType.RearTubeTemperatureMetric
+            Case MeasurementMetricType.RearTubeTemp
                 Item = CType(MenuParent.DropDownItems.Item("Rear Tube Temp"), ToolStripMenuItem)
-            Case MeasurementMetricType.VSWRMetric
+            Case MeasurementMetricType.VSWR
                 Item = CType(MenuParent.DropDownItems.Item("VSWR"), ToolStripMenuItem)
         End Select
         ' Item stays Nothing for an unlisted metric, and no entry is then marked.
@@ -298,13 +307,13 @@ Partial Public Class ControlPanelMini
     End Sub
 
     Private Sub cmdOnOff_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOnOff.Click
-        ' Power-off always asks for confirmation. A PowerState that is neither On nor Off leaves
-        ' the click with no effect.
-        If m_StateManager.State.PowerState = PowerState.On Then
+        ' Power-off always asks for confirmation. A PowerState that is neither Connected nor
+        ' PoweredOff leaves the click with no effect.
+        If m_StateManager.State.PowerState = PowerState.Connected Then
             If MsgBox("Are you sure you want to turn off the VELDANIA2000A?", MsgBoxStyle.YesNo, "Turn Off VELDANIA2000A") = MsgBoxResult.Yes Then
                 m_StateManager.OnOff()
             End If
-        ElseIf m_StateManager.State.PowerState = PowerState.Off Then
+        ElseIf m_StateManager.State.PowerState = PowerState.PoweredOff Then
             ' Without remote power-on support, pressing the button while the unit is off does
             ' nothing and shows no message.
             If m_StateManager.SupportsRemotePowerOn Then
@@ -337,8 +346,8 @@ Partial Public Class ControlPanelMini
     Private Sub StartMeasurementToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StartMeasurementToolStripMenuItem.Click
         Dim ItemA As ToolStripMenuItem
         Dim ItemB As ToolStripMenuItem
-        Dim MetricA As MeasurementMetricType = MeasurementMetricType.BiasMetric
-        Dim MetricB As MeasurementMetricType = MeasurementMetricType.BiasMetric
+        Dim MetricA As MeasurementMetricType = MeasurementMetricType.Bias
+        Dim MetricB As MeasurementMetricType = MeasurementMetricType.Bias
 
         ' If nothing is checked, the Bias default above is sent. If several items are checked, the
         ' last one in menu order wins.

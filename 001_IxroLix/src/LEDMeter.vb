@@ -20,6 +20,15 @@ Imports System.Drawing.Drawing2D
     Dim m_Led As Size
     Dim m_LedSpacing As Integer
 
+    Public Sub New()
+        m_PeakTimer = New Timer
+        AddHandler m_PeakTimer.Tick, AddressOf PeakTimer_Tick
+        ' The defaults that the property descriptions give; LevelMax starts at the total LED count.
+        Led1Count = 6
+        Led2Count = 6
+        Led3Count = 4
+        LevelMax = Led1Count + Led2Count + Led3Count
+    End Sub
 
     ''' <summary>
     ''' Analog maps the level linearly onto the LEDs; Log10 compresses the upper range so low levels

@@ -86,7 +86,7 @@ Public Class LedBulb
 			' Blink keeps the current m_On and leaves the repaint to the first tick, 100 ms later.
 			m_State = value
 			Select Case m_State
-				Case Framework.Hardware.LedStatus.Always
+				Case Framework.Hardware.LedStatus.On
 					m_On = True
 					m_BlinkTimer.Enabled = False
 					Invalidate()
@@ -94,7 +94,7 @@ Public Class LedBulb
 					m_On = False
 					m_BlinkTimer.Enabled = False
 					Invalidate()
-				Case Framework.Hardware.LedStatus.Blink
+				Case Framework.Hardware.LedStatus.Blinking
 					m_BlinkTimer.Enabled = True
 			End Select
 		End Set

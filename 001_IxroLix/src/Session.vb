@@ -459,19 +459,19 @@ Friend Class Session
     <System.Security.SecurityCritical()> _
     Private Shared Function GetApplicationInstanceID(ByVal Entry As System.Reflection.Assembly) As String
         ' The purpose of this routine is to return a unique ID for this application instance
-        ' This consists of the GUID assigned to the Typelib for the application, plus a
+        ' This consists of the GUID assigned to the application's assembly (its Guid attribute), plus a
         ' truncated version, major.minor only, of the version number of the startup assembly
 
         ' We need to perform a permission assertion since we typically dont have access
         ' to this information in a medium trust situation, part of the reason for this
         ' is to determine the single instance of the application - one app per app
-        Dim PermSet As New Security.PermissionSet(Security.Permissions.PermissionState.None)
+        Dim PermSet As New System.Security.PermissionSet(System.Security.Permissions.PermissionState.None)
         PermSet.AddPermission(New System.Security.Permissions.FileIOPermission(System.Security.Permissions.PermissionState.Unrestricted))
-        PermSet.AddPermission(New System.Security.Permissions.SecurityPermission(Security.Permissions.SecurityPermissionFlag.UnmanagedCode))
+        PermSet.AddPermission(New System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode))
         PermSet.Assert()
 
         ' Now do the work we needed to
-        Dim ID As System.Guid = System.Runtime.InteropServices.Marshal.GetTypeLibGuidForAssembly(Entry)
+        Dim ID As New System.Guid(CType(Attribute.GetCustomAttribute(Entry, GetType(System.Runtime.InteropServices.GuidAttribute)), System.Runtime.InteropServices.GuidAttribute).Value)
         Dim Full As String
         Dim Major As String
         Dim Minor As String

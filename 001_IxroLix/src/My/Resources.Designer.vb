@@ -44,5 +44,15 @@ Namespace My.Resources
                 resourceCulture = value
             End Set
         End Property
+
+        '''<summary>
+        '''  Looks up the tray icon, a resource of type System.Drawing.Icon.
+        '''</summary>
+        Friend ReadOnly Property VELDANIA_Director() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("VELDANIA_Director", resourceCulture)
+                Return CType(obj, System.Drawing.Icon)
+            End Get
+        End Property
     End Module
 End Namespace
