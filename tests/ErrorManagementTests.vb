@@ -26,6 +26,10 @@ Public Class ErrorManagementTests
 
     <Fact>
     Public Sub HookedHandlerReportsTheErrorAndUnhookDetachesIt()
+        UIThread.Run(AddressOf HookedHandlerReportsTheErrorAndUnhookDetachesItOnUI)
+    End Sub
+
+    Private Sub HookedHandlerReportsTheErrorAndUnhookDetachesItOnUI()
         Dim Ex As New InvalidOperationException("boom at the amplifier")
         GlobalHandlers.HookErrorHandling("support@director.example", "1.2.3.4", "VELDANIA Director")
         Dim Shown As List(Of String) = RaiseOnUIThread(Ex)
