@@ -22,6 +22,13 @@ Public Class SessionTests
         m_Program.OnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, MenuItemName), MenuItem).PerformClick())
     End Sub
 
+    ''' <summary>
+    ''' Double-clicks the tray icon, which opens the control panel.
+    ''' </summary>
+    Private Sub ShowPanel()
+        m_Program.OnUI(Sub() GetType(Session).GetMethod("m_TrayIcon_MouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m_Program.Session, {Nothing, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)}))
+    End Sub
+
     Private Function Panel() As ControlPanelMini
         Return DirectCast(m_Program.Get("m_ControlPanel"), ControlPanelMini)
     End Function
@@ -48,7 +55,8 @@ Public Class SessionTests
     Private Function ConnectAmplifier() As VELDANIA2000Connection
         Dim Manager As Object = HardwareTests.Member(HardwareTests.Member(m_Program.Session.StateManager, "m_Proxy"), "m_StateManager")
         Dim Connection As VELDANIA2000Connection = DirectCast(HardwareTests.Member(Manager, "m_Connection"), VELDANIA2000Connection)
-        m_Program.OnUI(Sub() Panel.ConnectToolStripMenuItem.PerformClick())
+        ShowPanel()
+        m_Program.OnUI(Sub() m_Program.Session.StateManager.Connect())
         Receive(Connection, "L")
         Receive(Connection, "W1:0312")
         Return Connection
@@ -82,6 +90,203 @@ Public Class SessionTests
         Assert.Contains("Version " & GetType(Session).Assembly.GetName.Version.ToString, Text)
         m_Program.OnUI(Sub() DirectCast(About.AcceptButton, Button).PerformClick())
         SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of AboutDialog).Any))
+    End Sub
+
+    <Fact>
+    Public Sub InstanceIdHoldsTheAssemblyGuidAndMajorMinorVersion()
+        Dim GetId As Reflection.MethodInfo = GetType(Session).GetMethod("GetApplicationInstanceID", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Dim Program As Reflection.Assembly = GetType(Session).Assembly
+        Dim Id As String = CStr(GetId.Invoke(Nothing, {Program}))
+        Assert.Equal(Id, CStr(GetId.Invoke(Nothing, {Program})))
+        Assert.Equal("20e7ae57-d93c-4163-86c7-4e7c7dff5bc9" & Program.GetName.Version.Major & "." & Program.GetName.Version.Minor, Id)
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurationDialogLoadsAndSavesThePowerOnMechanism()
+        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
+        Dim Dialog As ConfigurationDialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        m_Program.OnUI(Sub()
+                           Assert.Equal("DTR & RTS ON", Dialog.cboPowerOnMechanism.SelectedItem)
+                           Dialog.optRemote.Checked = True
+                           Assert.False(Dialog.cboCOMPort.Enabled)
+                           Assert.True(Dialog.txtRemoteAddress.Enabled AndAlso Dialog.txtNetworkPort.Enabled)
+                           Dialog.optLocal.Checked = True
+                           Assert.True(Dialog.cboCOMPort.Enabled)
+                           Assert.False(Dialog.txtRemoteAddress.Enabled OrElse Dialog.txtNetworkPort.Enabled)
+                           ' The port as a Windows machine would list it.
+                           Dialog.cboCOMPort.Items.Add("COM250")
+                           Dialog.cboCOMPort.SelectedItem = "COM250"
+                           Dialog.cboPowerOnMechanism.SelectedItem = "RTS ON"
+                           Dialog.cmdOK.PerformClick()
+                       End Sub)
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of ConfigurationDialog).Any))
+        Assert.Equal(0, StoredSettings.GetInt32("RemotePowerOnMechanism", -1))
+        Assert.Equal(RemotePowerOnSystem.RTS, CType(SessionFixture.Settings.RemotePowerOnMechanism, RemotePowerOnSystem))
+
+        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
+        Dialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        Assert.Equal("RTS ON", m_Program.OnUI(Function() Dialog.cboPowerOnMechanism.SelectedItem))
+        m_Program.OnUI(Sub() Dialog.cmdCancel.PerformClick())
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of ConfigurationDialog).Any))
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurationDialogRefusesAPortThatIsNotANumberAndAnEmptyRemoteAddress()
+        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
+        Dim Dialog As ConfigurationDialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        Dim Allowed As Boolean = SessionFixture.Settings.AllowRemoteConnections
+        For Each Mistake As Action In New Action() {Sub()
+                                                        Dialog.chkAllowRemoteConnections.Checked = True
+                                                        Dialog.txtNetworkPort.Text = "88x"
+                                                    End Sub,
+                                                    Sub()
+                                                        Dialog.txtNetworkPort.Text = "18873"
+                                                        Dialog.optRemote.Checked = True
+                                                        Dialog.txtRemoteAddress.Text = " "
+                                                    End Sub}
+            m_Program.OnUI(Mistake)
+            m_Program.BeginOnUI(Sub() Dialog.cmdOK.PerformClick())
+            Dim Warning As Form = m_Program.WaitForForm(Of Form)("Warning")
+            m_Program.OnUI(Sub() Warning.Close())
+            SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of Form).Any(Function(Open) Open.Text = "Warning")))
+            Assert.True(m_Program.OnUI(Function() Dialog.Visible))
+        Next
+        m_Program.OnUI(Sub() Dialog.cmdCancel.PerformClick())
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of ConfigurationDialog).Any))
+        Assert.Equal(Allowed, SessionFixture.Settings.AllowRemoteConnections)
+        Assert.False(SessionFixture.Settings.UseRemoteConnection)
+    End Sub
+
+    <Fact>
+    Public Sub PanelTypeAndKeepOnTopAreSavedAndEachPanelKeepsItsOwnPlace()
+        Click("m_KeepOnTopMenuItem")
+        Assert.True(StoredSettings.GetBoolean("KeepWindowOnTop", False))
+        Assert.True(m_Program.OnUI(Function() Panel.TopMost AndAlso DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked))
+        Click("m_KeepOnTopMenuItem")
+        Assert.False(StoredSettings.GetBoolean("KeepWindowOnTop", True))
+        Assert.False(m_Program.OnUI(Function() Panel.TopMost))
+
+        ShowPanel()
+        Dim MiniPlace As Point = m_Program.OnUI(Function() Panel.Location)
+        Dim MiniSize As Size = m_Program.OnUI(Function() Panel.Size)
+        Click("m_ControlPanelTypeLargeMenuItem")
+        Assert.Equal("Large", StoredSettings.GetString("ControlPanelType", ""))
+        Assert.IsType(Of ControlPanelLarge)(Panel)
+        Assert.True(m_Program.OnUI(Function() Panel.Visible AndAlso Panel.Width > MiniSize.Width * 1.4 AndAlso Panel.MatrixControl.Width > 1.4 * MiniSize.Width * 0.65))
+        Assert.True(ShowsOnDisplay("    DISCONNECTED    "))
+
+        m_Program.OnUI(Sub()
+                           Panel.Location = New Point(120, 130)
+                           Panel.Close()
+                       End Sub)
+        Assert.Equal(120, StoredSettings.GetInt32("LargeControlPanelLocationX", -1))
+        Assert.Equal(130, StoredSettings.GetInt32("LargeControlPanelLocationY", -1))
+        Assert.Equal(MiniPlace.X, StoredSettings.GetInt32("MiniControlPanelLocationX", -1))
+        Assert.Equal(MiniPlace.Y, StoredSettings.GetInt32("MiniControlPanelLocationY", -1))
+
+        ' The tray's double-click opens the Large panel where it was left.
+        ShowPanel()
+        Assert.IsType(Of ControlPanelLarge)(Panel)
+        Assert.Equal(New Point(120, 130), m_Program.OnUI(Function() Panel.Location))
+
+        Click("m_ControlPanelTypeMiniMenuItem")
+        Assert.IsType(Of ControlPanelMini)(Panel)
+        Assert.Equal(MiniPlace, m_Program.OnUI(Function() Panel.Location))
+        Assert.True(m_Program.OnUI(Function() DirectCast(m_Program.Get("m_ControlPanelTypeMiniMenuItem"), MenuItem).Checked AndAlso Not DirectCast(m_Program.Get("m_ControlPanelTypeLargeMenuItem"), MenuItem).Checked))
+    End Sub
+
+    <Fact>
+    Public Sub ConnectShowsDisconnectedWhenThePortCannotOpenThenPowerIsOff()
+        ShowPanel()
+        Click("m_ConnectMenuItem")
+        Assert.True(ShowsOnDisplay("    DISCONNECTED    "))
+        SessionFixture.WaitFor(Function() ShowsOnDisplay("    POWER IS OFF    "))
+        Assert.True(m_Program.OnUI(Function() DirectCast(m_Program.Get("m_DisconnectMenuItem"), MenuItem).Enabled AndAlso Not DirectCast(m_Program.Get("m_ConnectMenuItem"), MenuItem).Enabled))
+        Assert.True(m_Program.OnUI(Function() Panel.cmdOnOff.Enabled AndAlso Panel.DisconnectToolStripMenuItem.Enabled))
+        Click("m_DisconnectMenuItem")
+        Assert.True(m_Program.Session.StateManager.UIState.ConnectEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub AmplifierReportsReachTheDisplayLampsAndMeters()
+        Dim Connection As VELDANIA2000Connection = ConnectAmplifier()
+        Receive(Connection, "U" & ChrW(8) & ChrW(4))
+        Receive(Connection, "I5")
+        Connection.DecodeMessages(New Byte() {&H88, &HA4})
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Panel.ledOperate.State = LedStatus.On AndAlso Panel.ledProtection.State = LedStatus.On AndAlso
+                                                                    Panel.ledHeater.State = LedStatus.On AndAlso Panel.ledStandby.State = LedStatus.Off AndAlso Panel.ledPower.State = LedStatus.On AndAlso
+                                                                    Panel.meterForwardPower.Level = 8 AndAlso Panel.meterReflectedPower.Level = 4))
+        SessionFixture.WaitFor(Function() ShowsOnDisplay("£C¬¬¬¬¬________ STBY", "13.700-13.800 A3 USR"))
+    End Sub
+
+    <Fact>
+    Public Sub AnErrorShowsCentredUntilOprStbIsPressed()
+        Dim Connection As VELDANIA2000Connection = ConnectAmplifier()
+        Receive(Connection, "E0500")
+        Receive(Connection, "I2")
+        SessionFixture.WaitFor(Function() ShowsOnDisplay("    LINE VOLTAGE    ", "      TOO HIGH      "))
+        m_Program.OnUI(Sub() Panel.cmdOperateStandby.PerformClick())
+        Assert.Equal(Framework.Hardware.PowerState.Connected, m_Program.Session.StateManager.State.PowerState)
+        Receive(Connection, "I2")
+        SessionFixture.WaitFor(Function() ShowsOnDisplay("£C¬¬___________ STBY", "13.700-13.800 A3 USR"))
+    End Sub
+
+    <Fact>
+    Public Sub MeasurementChosenOnTheCmdMenuShowsOnLinesThreeAndFour()
+        Dim Connection As VELDANIA2000Connection = ConnectAmplifier()
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Panel.StartMeasurementToolStripMenuItem.Enabled))
+        m_Program.OnUI(Sub()
+                           Panel.MetricAToolStripMenuItem.DropDownItems("HV").PerformClick()
+                           Panel.MetricBToolStripMenuItem.DropDownItems("VSWR").PerformClick()
+                           Panel.StartMeasurementToolStripMenuItem.PerformClick()
+                       End Sub)
+        Assert.True(m_Program.Session.StateManager.State.IsMeasuring)
+        Receive(Connection, "l;4")
+        Receive(Connection, "z2814")
+        Receive(Connection, "I5")
+        SessionFixture.WaitFor(Function() ShowsOnDisplay("£C¬¬¬¬¬________ STBY", "13.700-13.800 A3 USR", " HV        VSWR     ", " 2.88kV    1.50     "))
+        Assert.True(m_Program.OnUI(Function() DirectCast(Panel.MetricAToolStripMenuItem.DropDownItems("HV"), ToolStripMenuItem).Checked))
+
+        m_Program.OnUI(Sub() Panel.StopMeasurementToolStripMenuItem.PerformClick())
+        Assert.False(m_Program.Session.StateManager.State.IsMeasuring)
+    End Sub
+
+    <Fact>
+    Public Sub OffAsksForConfirmationFirst()
+        ConnectAmplifier()
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Panel.cmdOnOff.Enabled))
+        m_Program.BeginOnUI(Sub() Panel.cmdOnOff.PerformClick())
+        Dim Question As Form = m_Program.WaitForForm(Of Form)("Turn Off VELDANIA2000A")
+        m_Program.OnUI(Sub() Question.Close())
+        Assert.Equal(Framework.Hardware.PowerState.Connected, m_Program.Session.StateManager.State.PowerState)
+    End Sub
+
+    <Fact>
+    Public Sub AllowingRemoteConnectionsServesTheStateManagerToAClient()
+        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
+        Dim Dialog As ConfigurationDialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        m_Program.OnUI(Sub()
+                           Dialog.cboCOMPort.Items.Add("COM250")
+                           Dialog.cboCOMPort.SelectedItem = "COM250"
+                           Dialog.chkAllowRemoteConnections.Checked = True
+                           Dialog.txtNetworkPort.Text = "18873"
+                           Dialog.cmdOK.PerformClick()
+                       End Sub)
+        SessionFixture.WaitFor(Function() m_Program.Get("m_WCFHost") IsNot Nothing)
+
+        ' A client connects as Session does in Remote mode.
+        Dim Client As StateManagerRemotableWrapper = StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(SecurityMode.None), New EndpointAddress("net.tcp://localhost:18873/VELDANIA2000StateManager"))
+        Assert.NotNull(Client)
+        ' Mono's WCF breaks the channel at the server's first change notification (README), so the
+        ' client here reads and drives the server without one.
+        Dim Server As StateManagerRemotableWrapper = m_Program.Session.StateManager
+        Assert.Equal(Server.State.DisplayLine1, Client.State.DisplayLine1)
+        Assert.Equal(Server.COMPort, Client.COMPort)
+        Client.SetMetricA(MeasurementMetricType.VSWR)
+        SessionFixture.WaitFor(Function() Server.State.MetricA = MeasurementMetricType.VSWR)
+        Assert.Equal(MeasurementMetricType.VSWR, Client.State.MetricA)
+        ' Under Mono closing the channel waits for its timeout (README), so the client aborts it.
+        CType(Client.Proxy, ICommunicationObject).Abort()
     End Sub
 
 End Class
