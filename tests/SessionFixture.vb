@@ -22,6 +22,7 @@ Public Class SessionFixture
             .VELDANIA2000COMPort = "COM250"
             .ControlPanelType = "Mini"
             .ShowControlPanelOnStartup = True
+            .KeepWindowOnTop = True
             .MiniControlPanelLocationX = 40
             .MiniControlPanelLocationY = 50
             .LargeControlPanelLocationX = -1

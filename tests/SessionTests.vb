@@ -29,6 +29,18 @@ Public Class SessionTests
         m_Program.OnUI(Sub() GetType(Session).GetMethod("m_TrayIcon_MouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(m_Program.Session, {Nothing, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0)}))
     End Sub
 
+    ''' <summary>
+    ''' Chooses Configuration... on the tray menu and gives the dialog it opens.
+    ''' </summary>
+    Private Function OpenConfiguration() As ConfigurationDialog
+        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
+        Return m_Program.WaitForForm(Of ConfigurationDialog)()
+    End Function
+
+    Private Sub WaitUntilClosed(Of T As Form)()
+        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of T).Any))
+    End Sub
+
     Private Function Panel() As ControlPanelMini
         Return DirectCast(m_Program.Get("m_ControlPanel"), ControlPanelMini)
     End Function
@@ -74,6 +86,8 @@ Public Class SessionTests
                      m_Program.OnUI(Function() Tray.ContextMenu.MenuItems.Cast(Of MenuItem).Select(Function(Item) Item.Text).ToArray))
         Assert.Equal({"Large", "Mini"}, m_Program.OnUI(Function() DirectCast(m_Program.Get("m_ControlPanelTypeMenuItem"), MenuItem).MenuItems.Cast(Of MenuItem).Select(Function(Item) Item.Text).ToArray))
         Assert.Empty(m_Program.OnUI(Function() Application.OpenForms.OfType(Of SplashScreen).ToList))
+        ' Keep on top, saved on, is shown checked and keeps the panel on top.
+        Assert.True(m_Program.OnUI(Function() DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked AndAlso Panel.TopMost))
 
         Assert.IsType(Of ControlPanelMini)(Panel)
         Assert.True(m_Program.OnUI(Function() Panel.Visible))
@@ -89,7 +103,7 @@ Public Class SessionTests
         Assert.Contains("VELDANIA Director", Text)
         Assert.Contains("Version " & GetType(Session).Assembly.GetName.Version.ToString, Text)
         m_Program.OnUI(Sub() DirectCast(About.AcceptButton, Button).PerformClick())
-        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of AboutDialog).Any))
+        WaitUntilClosed(Of AboutDialog)()
     End Sub
 
     <Fact>
@@ -103,8 +117,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub ConfigurationDialogLoadsAndSavesThePowerOnMechanism()
-        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
-        Dim Dialog As ConfigurationDialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        Dim Dialog As ConfigurationDialog = OpenConfiguration()
         m_Program.OnUI(Sub()
                            Assert.Equal("DTR & RTS ON", Dialog.cboPowerOnMechanism.SelectedItem)
                            Dialog.optRemote.Checked = True
@@ -119,21 +132,19 @@ Public Class SessionTests
                            Dialog.cboPowerOnMechanism.SelectedItem = "RTS ON"
                            Dialog.cmdOK.PerformClick()
                        End Sub)
-        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of ConfigurationDialog).Any))
+        WaitUntilClosed(Of ConfigurationDialog)()
         Assert.Equal(0, StoredSettings.GetInt32("RemotePowerOnMechanism", -1))
         Assert.Equal(RemotePowerOnSystem.RTS, CType(SessionFixture.Settings.RemotePowerOnMechanism, RemotePowerOnSystem))
 
-        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
-        Dialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        Dialog = OpenConfiguration()
         Assert.Equal("RTS ON", m_Program.OnUI(Function() Dialog.cboPowerOnMechanism.SelectedItem))
         m_Program.OnUI(Sub() Dialog.cmdCancel.PerformClick())
-        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of ConfigurationDialog).Any))
+        WaitUntilClosed(Of ConfigurationDialog)()
     End Sub
 
     <Fact>
     Public Sub ConfigurationDialogRefusesAPortThatIsNotANumberAndAnEmptyRemoteAddress()
-        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
-        Dim Dialog As ConfigurationDialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        Dim Dialog As ConfigurationDialog = OpenConfiguration()
         Dim Allowed As Boolean = SessionFixture.Settings.AllowRemoteConnections
         For Each Mistake As Action In New Action() {Sub()
                                                         Dialog.chkAllowRemoteConnections.Checked = True
@@ -152,21 +163,21 @@ Public Class SessionTests
             Assert.True(m_Program.OnUI(Function() Dialog.Visible))
         Next
         m_Program.OnUI(Sub() Dialog.cmdCancel.PerformClick())
-        SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of ConfigurationDialog).Any))
+        WaitUntilClosed(Of ConfigurationDialog)()
         Assert.Equal(Allowed, SessionFixture.Settings.AllowRemoteConnections)
         Assert.False(SessionFixture.Settings.UseRemoteConnection)
     End Sub
 
     <Fact>
     Public Sub PanelTypeAndKeepOnTopAreSavedAndEachPanelKeepsItsOwnPlace()
+        ShowPanel()
+        Click("m_KeepOnTopMenuItem")
+        Assert.False(StoredSettings.GetBoolean("KeepWindowOnTop", True))
+        Assert.False(m_Program.OnUI(Function() Panel.TopMost OrElse DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked))
         Click("m_KeepOnTopMenuItem")
         Assert.True(StoredSettings.GetBoolean("KeepWindowOnTop", False))
         Assert.True(m_Program.OnUI(Function() Panel.TopMost AndAlso DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked))
-        Click("m_KeepOnTopMenuItem")
-        Assert.False(StoredSettings.GetBoolean("KeepWindowOnTop", True))
-        Assert.False(m_Program.OnUI(Function() Panel.TopMost))
 
-        ShowPanel()
         Dim MiniPlace As Point = m_Program.OnUI(Function() Panel.Location)
         Dim MiniSize As Size = m_Program.OnUI(Function() Panel.Size)
         Click("m_ControlPanelTypeLargeMenuItem")
@@ -263,8 +274,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub AllowingRemoteConnectionsServesTheStateManagerToAClient()
-        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
-        Dim Dialog As ConfigurationDialog = m_Program.WaitForForm(Of ConfigurationDialog)()
+        Dim Dialog As ConfigurationDialog = OpenConfiguration()
         m_Program.OnUI(Sub()
                            Dialog.cboCOMPort.Items.Add("COM250")
                            Dialog.cboCOMPort.SelectedItem = "COM250"

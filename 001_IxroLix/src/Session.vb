@@ -134,6 +134,7 @@ Friend Class Session
             Me.m_ControlPanelTypeMenuItem.MenuItems.Add(Me.m_ControlPanelTypeLargeMenuItem)
             Me.m_ControlPanelTypeMenuItem.MenuItems.Add(Me.m_ControlPanelTypeMiniMenuItem)
             SetControlPanelMenuChecked(SystemConfiguration.Instance.VELDANIAConfiguration.ControlPanelType, True)
+            Me.m_KeepOnTopMenuItem.Checked = SystemConfiguration.Instance.VELDANIAConfiguration.KeepWindowOnTop
 
             Me.m_TrayIcon = New NotifyIcon()
             Me.m_TrayIcon.Text = "VELDANIA Director"
