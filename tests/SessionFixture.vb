@@ -67,6 +67,13 @@ Public Class SessionFixture
         Return OnUI(Function() HardwareTests.Member(Session, Name))
     End Function
 
+    ''' <summary>
+    ''' The tray menu's item of that field name in Session.
+    ''' </summary>
+    Friend Function TrayItem(ByVal Name As String) As MenuItem
+        Return DirectCast(HardwareTests.Member(Session, Name), MenuItem)
+    End Function
+
     Friend Function OnUI(Of T)(ByVal Work As Func(Of T)) As T
         Return DirectCast(m_Marshal.Invoke(Work), T)
     End Function
@@ -103,7 +110,7 @@ Public Class SessionFixture
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        OnUI(Sub() DirectCast(HardwareTests.Member(Session, "m_ExitMenuItem"), MenuItem).PerformClick())
+        OnUI(Sub() TrayItem("m_ExitMenuItem").PerformClick())
         If Not m_Ended.Wait(10000) Then Throw New TimeoutException("Exit did not end the session")
     End Sub
 End Class

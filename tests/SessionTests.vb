@@ -19,7 +19,7 @@ Public Class SessionTests
     End Sub
 
     Private Sub Click(ByVal MenuItemName As String)
-        m_Program.OnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, MenuItemName), MenuItem).PerformClick())
+        m_Program.OnUI(Sub() m_Program.TrayItem(MenuItemName).PerformClick())
     End Sub
 
     ''' <summary>
@@ -33,7 +33,7 @@ Public Class SessionTests
     ''' Chooses Configuration... on the tray menu and gives the dialog it opens.
     ''' </summary>
     Private Function OpenConfiguration() As ConfigurationDialog
-        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_ConfigurationMenuItem"), MenuItem).PerformClick())
+        m_Program.BeginOnUI(Sub() m_Program.TrayItem("m_ConfigurationMenuItem").PerformClick())
         Return m_Program.WaitForForm(Of ConfigurationDialog)()
     End Function
 
@@ -84,10 +84,10 @@ Public Class SessionTests
         Assert.True(m_Program.OnUI(Function() Tray.Visible AndAlso Tray.Icon IsNot Nothing AndAlso Tray.Text = "VELDANIA Director"))
         Assert.Equal({"&Configuration...", "Control Panel Type", "Keep on top", "-", "Connect", "Disconnect", "-", "&About...", "-", "E&xit"},
                      m_Program.OnUI(Function() Tray.ContextMenu.MenuItems.Cast(Of MenuItem).Select(Function(Item) Item.Text).ToArray))
-        Assert.Equal({"Large", "Mini"}, m_Program.OnUI(Function() DirectCast(m_Program.Get("m_ControlPanelTypeMenuItem"), MenuItem).MenuItems.Cast(Of MenuItem).Select(Function(Item) Item.Text).ToArray))
+        Assert.Equal({"Large", "Mini"}, m_Program.OnUI(Function() m_Program.TrayItem("m_ControlPanelTypeMenuItem").MenuItems.Cast(Of MenuItem).Select(Function(Item) Item.Text).ToArray))
         Assert.Empty(m_Program.OnUI(Function() Application.OpenForms.OfType(Of SplashScreen).ToList))
         ' Keep on top, saved on, is shown checked and keeps the panel on top.
-        Assert.True(m_Program.OnUI(Function() DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked AndAlso Panel.TopMost))
+        Assert.True(m_Program.OnUI(Function() m_Program.TrayItem("m_KeepOnTopMenuItem").Checked AndAlso Panel.TopMost))
 
         Assert.IsType(Of ControlPanelMini)(Panel)
         Assert.True(m_Program.OnUI(Function() Panel.Visible))
@@ -97,7 +97,7 @@ Public Class SessionTests
 
     <Fact>
     Public Sub AboutShowsTheNameAndVersionAndClosesWithOK()
-        m_Program.BeginOnUI(Sub() DirectCast(HardwareTests.Member(m_Program.Session, "m_AboutMenuItem"), MenuItem).PerformClick())
+        m_Program.BeginOnUI(Sub() m_Program.TrayItem("m_AboutMenuItem").PerformClick())
         Dim About As AboutDialog = m_Program.WaitForForm(Of AboutDialog)()
         Dim Text As String = m_Program.OnUI(Function() String.Join(" ", About.Controls.Cast(Of Control).Select(Function(Item) Item.Text)))
         Assert.Contains("VELDANIA Director", Text)
@@ -173,10 +173,10 @@ Public Class SessionTests
         ShowPanel()
         Click("m_KeepOnTopMenuItem")
         Assert.False(StoredSettings.GetBoolean("KeepWindowOnTop", True))
-        Assert.False(m_Program.OnUI(Function() Panel.TopMost OrElse DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked))
+        Assert.False(m_Program.OnUI(Function() Panel.TopMost OrElse m_Program.TrayItem("m_KeepOnTopMenuItem").Checked))
         Click("m_KeepOnTopMenuItem")
         Assert.True(StoredSettings.GetBoolean("KeepWindowOnTop", False))
-        Assert.True(m_Program.OnUI(Function() Panel.TopMost AndAlso DirectCast(m_Program.Get("m_KeepOnTopMenuItem"), MenuItem).Checked))
+        Assert.True(m_Program.OnUI(Function() Panel.TopMost AndAlso m_Program.TrayItem("m_KeepOnTopMenuItem").Checked))
 
         Dim MiniPlace As Point = m_Program.OnUI(Function() Panel.Location)
         Dim MiniSize As Size = m_Program.OnUI(Function() Panel.Size)
@@ -203,7 +203,7 @@ Public Class SessionTests
         Click("m_ControlPanelTypeMiniMenuItem")
         Assert.IsType(Of ControlPanelMini)(Panel)
         Assert.Equal(MiniPlace, m_Program.OnUI(Function() Panel.Location))
-        Assert.True(m_Program.OnUI(Function() DirectCast(m_Program.Get("m_ControlPanelTypeMiniMenuItem"), MenuItem).Checked AndAlso Not DirectCast(m_Program.Get("m_ControlPanelTypeLargeMenuItem"), MenuItem).Checked))
+        Assert.True(m_Program.OnUI(Function() m_Program.TrayItem("m_ControlPanelTypeMiniMenuItem").Checked AndAlso Not m_Program.TrayItem("m_ControlPanelTypeLargeMenuItem").Checked))
     End Sub
 
     <Fact>
@@ -212,7 +212,7 @@ Public Class SessionTests
         Click("m_ConnectMenuItem")
         Assert.True(ShowsOnDisplay("    DISCONNECTED    "))
         SessionFixture.WaitFor(Function() ShowsOnDisplay("    POWER IS OFF    "))
-        Assert.True(m_Program.OnUI(Function() DirectCast(m_Program.Get("m_DisconnectMenuItem"), MenuItem).Enabled AndAlso Not DirectCast(m_Program.Get("m_ConnectMenuItem"), MenuItem).Enabled))
+        Assert.True(m_Program.OnUI(Function() m_Program.TrayItem("m_DisconnectMenuItem").Enabled AndAlso Not m_Program.TrayItem("m_ConnectMenuItem").Enabled))
         Assert.True(m_Program.OnUI(Function() Panel.cmdOnOff.Enabled AndAlso Panel.DisconnectToolStripMenuItem.Enabled))
         Click("m_DisconnectMenuItem")
         Assert.True(m_Program.Session.StateManager.UIState.ConnectEnabled)
