@@ -4,14 +4,19 @@ Imports Xunit
 
 Public Class ErrorManagementTests
 
-    ''' <summary>Raises Ex on the UI thread and gives the captions of the windows that it opened.</summary>
+    ''' <summary>
+    ''' Raises Ex on the UI thread and gives the captions and the text boxes' texts of the windows
+    ''' that it opened, each closed by its button where it has one.
+    ''' </summary>
     Private Shared Function RaiseOnUIThread(ByVal Ex As Exception) As List(Of String)
         Dim Shown As New List(Of String)
         Using Closer As New Timer With {.Interval = 300}
             AddHandler Closer.Tick, Sub(s, e)
                                         For Each OpenForm As Form In Application.OpenForms.Cast(Of Form).ToList
                                             Shown.Add(OpenForm.Text)
-                                            OpenForm.Close()
+                                            Shown.AddRange(OpenForm.Controls.OfType(Of TextBox).Select(Function(Box) Box.Text))
+                                            Dim OKButton As Button = OpenForm.Controls.OfType(Of Button).FirstOrDefault
+                                            If OKButton Is Nothing Then OpenForm.Close() Else OKButton.PerformClick()
                                         Next
                                     End Sub
             Closer.Start()
@@ -35,13 +40,14 @@ Public Class ErrorManagementTests
         Dim Shown As List(Of String) = RaiseOnUIThread(Ex)
         GlobalHandlers.UnhookErrorHandling()
         Dim ShownAfter As List(Of String) = RaiseOnUIThread(Ex)
-        Assert.Equal(New String() {"VELDANIA Director"}, Shown)
+        Assert.Equal(2, Shown.Count)
+        Assert.Equal("VELDANIA Director", Shown(0))
         Assert.Empty(ShownAfter)
 
-        Dim Report As String = GlobalHandlers.GetReport(Ex)
+        Dim Report As String = Shown(1)
+        Assert.StartsWith("Please send this report to support@director.example", Report)
         Assert.Contains("boom at the amplifier", Report)
         Assert.Contains("VELDANIA Director", Report)
-        Assert.Contains("support@director.example", Report)
         Assert.Contains(ExceptionFormatter.GetCrashHash(Ex), Report)
     End Sub
 

@@ -34,10 +34,18 @@ Public NotInheritable Class GlobalHandlers
     End Sub
 
     Private Shared Sub ShowReport(ByVal Ex As Exception)
-        MessageBox.Show(GetReport(Ex), m_SystemName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        ' A window of a fixed size, so that a long report scrolls instead of running off the screen
+        Using ReportForm As New Form With {.Text = m_SystemName, .Size = New Drawing.Size(640, 480), .StartPosition = FormStartPosition.CenterScreen}
+            Dim OKButton As New Button With {.Text = "OK", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK}
+            ReportForm.Controls.Add(New TextBox With {.Text = GetReport(Ex), .Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill})
+            ReportForm.Controls.Add(OKButton)
+            ReportForm.AcceptButton = OKButton
+            ReportForm.ActiveControl = OKButton
+            ReportForm.ShowDialog()
+        End Using
     End Sub
 
-    Friend Shared Function GetReport(ByVal Ex As Exception) As String
+    Private Shared Function GetReport(ByVal Ex As Exception) As String
         Return "Please send this report to " & m_SupportAddress & vbCrLf & vbCrLf & New ExceptionFormatter().GetPlainTextError(Ex, m_SystemName, m_VersionNumber)
     End Function
 End Class
