@@ -274,6 +274,9 @@ Public Class SessionTests
 
     <Fact>
     Public Sub AllowingRemoteConnectionsServesTheStateManagerToAClient()
+        Dim Address As New EndpointAddress("net.tcp://localhost:18873/VELDANIA2000StateManager")
+        ' With nothing listening yet the client gets Nothing, for Session to offer Retry Connection.
+        Assert.Null(StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(SecurityMode.None), Address))
         Dim Dialog As ConfigurationDialog = OpenConfiguration()
         m_Program.OnUI(Sub()
                            Dialog.cboCOMPort.Items.Add("COM250")
@@ -285,7 +288,7 @@ Public Class SessionTests
         SessionFixture.WaitFor(Function() m_Program.Get("m_WCFHost") IsNot Nothing)
 
         ' A client connects as Session does in Remote mode.
-        Dim Client As StateManagerRemotableWrapper = StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(SecurityMode.None), New EndpointAddress("net.tcp://localhost:18873/VELDANIA2000StateManager"))
+        Dim Client As StateManagerRemotableWrapper = StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(SecurityMode.None), Address)
         Assert.NotNull(Client)
         ' Mono's WCF breaks the channel at the server's first change notification (README), so the
         ' client here reads and drives the server without one.

@@ -67,7 +67,13 @@ Public Class StateManagerRemotableWrapper
         'Open the ChannelFactory in prep
         TempWrapper.m_ChannelFactory.Open()
         'Grab a channel to work on from that factory
-        Dim TempProxy As IStateManager = TempWrapper.m_ChannelFactory.CreateChannel
+        Dim TempProxy As IStateManager
+        Try
+            TempProxy = TempWrapper.m_ChannelFactory.CreateChannel
+        Catch exRefused As System.Net.Sockets.SocketException
+            ' Under Mono CreateChannel already connects, so a server that cannot be reached shows here.
+            Return Nothing
+        End Try
         'Wire up the Faulted handler for the factory and channel
         AddHandler CType(TempProxy, ICommunicationObject).Faulted, AddressOf TempWrapper.ChannelFaultedHandler
         ' The Faulted handler is attached before the first call, so a fault during SubscribeEvents
