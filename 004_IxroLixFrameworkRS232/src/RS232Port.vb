@@ -10,6 +10,10 @@ Public Class RS232Port
     Private WithEvents m_Port As New SerialPort
     Public Event DataReceived As EventHandler(Of RS232DataReceivedEventArgs)
     Public Event PortClosed As EventHandler(Of EventArgs)
+    ''' <summary>
+    ''' The ports that this program holds open, so that ForcePortClosed can reach them.
+    ''' </summary>
+    Private Shared ReadOnly m_OpenPorts As New List(Of RS232Port)
 
     Public Shared Function GetPortNames() As String()
         Return SerialPort.GetPortNames
@@ -18,6 +22,12 @@ Public Class RS232Port
         Using TempPort As New SerialPort(PortName)
             TempPort.Close()
         End Using
+        ' A port held open by another RS232Port of this program is closed through that object.
+        SyncLock m_OpenPorts
+            For Each OpenPort As RS232Port In m_OpenPorts.ToArray
+                If String.Equals(OpenPort.m_Port.PortName, PortName, StringComparison.OrdinalIgnoreCase) Then OpenPort.Disconnect()
+            Next
+        End SyncLock
     End Sub
 
     Public Property ReceivedBytesThreshold() As Integer
@@ -71,6 +81,9 @@ Public Class RS232Port
             'Try to open the com port
             Try
                 .Open()
+                SyncLock m_OpenPorts
+                    m_OpenPorts.Add(Me)
+                End SyncLock
             Catch ex As Exception
                 ' Closing after a failed open leaves IsOpen False. The caught exception is
                 ' dropped, so PortClosed is the only sign of the failure.
@@ -90,6 +103,9 @@ Public Class RS232Port
             m_Port.DiscardOutBuffer()
             m_Port.Close()
         End If
+        SyncLock m_OpenPorts
+            m_OpenPorts.Remove(Me)
+        End SyncLock
     End Sub
     Public Sub SendData(ByVal Data() As Char)
         If Data Is Nothing Then Throw New ArgumentNullException("Data")
@@ -130,6 +146,7 @@ Public Class RS232Port
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                Disconnect()
                 m_Port.Dispose()
             End If
         End If
@@ -160,6 +177,9 @@ Public Class RS232Port
     End Sub
 
     Private Sub m_Port_ErrorReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialErrorReceivedEventArgs) Handles m_Port.ErrorReceived
-        Throw New RS232Exception("Error Received from COM port " & m_Port.PortName)
+        ' A framing, parity or overrun error spoils the bytes waiting, so they are dropped. An
+        ' exception thrown here, on the port's own thread, could not be caught and would end the
+        ' process.
+        If m_Port.IsOpen Then m_Port.DiscardInBuffer()
     End Sub
 End Class
