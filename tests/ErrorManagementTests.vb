@@ -36,6 +36,7 @@ Public Class ErrorManagementTests
 
     Private Sub HookedHandlerReportsTheErrorAndUnhookDetachesItOnUI()
         Dim Ex As New InvalidOperationException("boom at the amplifier")
+        Ex.Data.Add("Port", Nothing)
         GlobalHandlers.HookErrorHandling("support@director.example", "1.2.3.4", "VELDANIA Director")
         Dim Shown As List(Of String) = RaiseOnUIThread(Ex)
         GlobalHandlers.UnhookErrorHandling()
@@ -49,6 +50,7 @@ Public Class ErrorManagementTests
         Assert.Contains("boom at the amplifier", Report)
         Assert.Contains("VELDANIA Director", Report)
         Assert.Contains(ExceptionFormatter.GetCrashHash(Ex), Report)
+        Assert.Contains("Port : ", Report)
     End Sub
 
 End Class

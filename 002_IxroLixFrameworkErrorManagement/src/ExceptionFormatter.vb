@@ -827,7 +827,7 @@ Class ExceptionFormatter
                             If Additional.Count > 0 Then
                                 CollectionCount = Additional.Count - 1
                                 For i = 0 To CollectionCount
-                                    RetVal.Add(Additional.GetKey(i), CleanHTML(Additional.Item(i)))
+                                    RetVal(Additional.GetKey(i) & "") = CleanHTML(Additional.Item(i))
                                 Next
                             End If
                         End If
@@ -851,7 +851,7 @@ Class ExceptionFormatter
             RetVal.Clear()
 
             For Each de In Ex.Data
-                RetVal.Add(de.Key.ToString(), CleanHTML(de.Value.ToString()))
+                RetVal.Add(de.Key.ToString(), CleanHTML(Convert.ToString(de.Value)))
             Next
 
             ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(RetVal)
@@ -924,7 +924,7 @@ Class ExceptionFormatter
                             If Additional.Count > 0 Then
                                 CollectionCount = Additional.Count - 1
                                 For i = 0 To CollectionCount
-                                    RetVal.Add(Additional.GetKey(i), Additional.Item(i))
+                                    RetVal(Additional.GetKey(i) & "") = Additional.Item(i)
                                 Next
                             End If
                         End If
@@ -944,12 +944,12 @@ Class ExceptionFormatter
 
         'Extra data:
         If Ex.Data IsNot Nothing Then
-            ExceptionInformation = ExceptionInformation & "Exception Data"
+            ExceptionInformation = ExceptionInformation & "Exception Data" & vbCrLf
 
             RetVal.Clear()
 
             For Each de In Ex.Data
-                RetVal.Add(de.Key.ToString(), de.Value.ToString())
+                RetVal.Add(de.Key.ToString(), Convert.ToString(de.Value))
             Next
 
             ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(RetVal)
@@ -961,7 +961,7 @@ Class ExceptionFormatter
             RetVal.Clear()
             RetVal.Add("StackTrace", Ex.StackTrace)
             ExceptionInformation = ExceptionInformation & vbCrLf
-            ExceptionInformation = ExceptionInformation & "Stack Trace"
+            ExceptionInformation = ExceptionInformation & "Stack Trace" & vbCrLf
 
             ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(RetVal)
         End If
