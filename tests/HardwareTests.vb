@@ -78,6 +78,11 @@ Public Class HardwareTests
         m_Connection.DecodeMessages(New Byte() {AscW("O"c), &H0})
         m_Connection.DecodeMessages(New Byte() {})
         Assert.Equal(1, Operate)
+        ' A frame that ends after the first letter of a two-letter type is reported as unknown.
+        Dim Unknown As String = Nothing
+        AddHandler m_Connection.UnknownMessage, Sub(s, e) Unknown = e.Message
+        m_Connection.DecodeMessages(New Byte() {&H71, &H41, AscW("W"c), &HD})
+        Assert.Equal("From: 41 To: 71 Command: W Data: ", Unknown)
 
         Dim Forward As Integer = -1, Reflected As Integer = -1
         Using Both As New CountdownEvent(2)
@@ -101,11 +106,11 @@ Public Class HardwareTests
         Detect()
         m_Wrapper.StartMeasuring(MeasurementMetricType.Bias, MeasurementMetricType.HV)
         Receive("b45")
-        Receive("I3")
         Dim State As AmplifierState = m_Wrapper.State
         Assert.Equal("-34V", State.MetricAValue)
         Assert.Equal(" BIAS      HV       ", State.DisplayLine3)
         Assert.Equal(" -34V              ", State.DisplayLine4.Substring(0, 19))
+        Receive("I3")
         Assert.Equal("£C¬¬¬__________ STBY", State.DisplayLine1)
     End Sub
 

@@ -87,7 +87,7 @@ Public Class StateManager
                     RaiseEvent StateChanged(Me, New System.EventArgs)
                 End If
 
-                m_CurrentCOMPort = value
+                m_CurrentCOMPort = value.ToUpper
 
                 If m_CurrentCOMPort.Trim = "" Then
                     m_AmplifierState.CanConnect = False
@@ -181,6 +181,7 @@ Public Class StateManager
         If m_AmplifierState.MetricB = e.Metric Then
             m_AmplifierState.MetricBValue = e.Value
         End If
+        RefreshStatus()
     End Sub
 
     Private Sub m_Connection_LEDStatusUpdate(ByVal sender As Object, ByVal e As LEDStatusEventArgs) Handles m_Connection.LEDStatusUpdate

@@ -2050,8 +2050,15 @@ Public Class VELDANIA2000Connection
     ''' <param name="Method">The RS232 method to use to perform the power on</param>
     ''' <remarks></remarks>
     Public Sub PerformRemotePowerOn(ByVal Method As RemotePowerOnSystem)
-        ' Keep Track of whether or not we need to re-connect afterwards
-        m_WasConnectedBeforePowerON = m_RS232.IsOpen
+        If m_RemotePowerOnRS232Connection Is Nothing Then
+            ' Keep Track of whether or not we need to re-connect afterwards
+            m_WasConnectedBeforePowerON = m_RS232.IsOpen
+        Else
+            ' A pulse is still running: its port is closed here and this pulse starts afresh. The
+            ' main port was closed by that pulse, which already noted whether to reopen it.
+            m_PowerOnTimer.Stop()
+            m_RemotePowerOnRS232Connection.Dispose()
+        End If
 
         ' Disconnect if already connected
         If m_WasConnectedBeforePowerON Then
@@ -2444,6 +2451,10 @@ Public Class VELDANIA2000Connection
                     ' PerformRemotePowerOn, while the pulse port is still open.
                     m_RemotePowerOnRS232Connection = Nothing
                 End If
+
+                ' Stopped, so that neither timer's Elapsed runs on the ports released above.
+                m_TimeoutTimer.Dispose()
+                m_PowerOnTimer.Dispose()
 
             End If
         End If

@@ -58,13 +58,15 @@ Friend Class VELDANIAMessage
     Dim MsgType As String = Chr(m_MessageData(2))
     i = 3
     Select Case MsgType
-      ' These letters always take the following byte as a second type character. M does so only
-      ' when the next character is also M, giving MM.
+      ' These letters take the following byte, where there is one, as a second type character. M
+      ' does so only when the next character is also M, giving MM.
       Case "G", "W", "X", "Y"
-        MsgType = MsgType & Chr(m_MessageData(3))
-        i = 4
+        If (m_MessageData.Length > 3) Then
+          MsgType = MsgType & Chr(m_MessageData(3))
+          i = 4
+        End If
       Case "M"
-        If (Chr(m_MessageData(3)) = "M") Then
+        If (m_MessageData.Length > 3 AndAlso Chr(m_MessageData(3)) = "M") Then
           MsgType = MsgType & Chr(m_MessageData(3))
           i = 4
         End If

@@ -36,7 +36,9 @@ Friend Class StateManagerProxy
     Friend Sub SubscribeEventsLocal(ByVal Callback As IStateManagerCallbacks)
         'This is a local callback, from within the StateManagerRemotableWrapper itself, for a locally
         'run StateManagerProxy.
-        m_EventSubscribers.Add(Callback)
+        SyncLock m_EventSubscribers
+            m_EventSubscribers.Add(Callback)
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -127,21 +129,25 @@ Friend Class StateManagerProxy
         'Get the calling OperationContext (the thing that calls this event)
         Dim CallbackHandler As IStateManagerCallbacks = OperationContext.Current.GetCallbackChannel(Of IStateManagerCallbacks)()
         'Add it to the list of subscribers
-        If Not m_EventSubscribers.Contains(CallbackHandler) Then
-            ' The Contains check keeps a client that subscribes twice from receiving each
-            ' notification twice.
-            m_EventSubscribers.Add(CallbackHandler)
-        End If
+        SyncLock m_EventSubscribers
+            If Not m_EventSubscribers.Contains(CallbackHandler) Then
+                ' The Contains check keeps a client that subscribes twice from receiving each
+                ' notification twice.
+                m_EventSubscribers.Add(CallbackHandler)
+            End If
+        End SyncLock
     End Sub
 
     Public Sub UnsubscribeEvents() Implements IStateManager.UnsubscribeEvents
         'Get the calling OperationContext (the thing that calls this event)
         Dim CallbackHandler As IStateManagerCallbacks = OperationContext.Current.GetCallbackChannel(Of IStateManagerCallbacks)()
         'Remove it from the list of subscribers if present
-        If m_EventSubscribers.Contains(CallbackHandler) Then
-            ' Unsubscribing a client that never subscribed leaves the list unchanged.
-            m_EventSubscribers.Remove(CallbackHandler)
-        End If
+        SyncLock m_EventSubscribers
+            If m_EventSubscribers.Contains(CallbackHandler) Then
+                ' Unsubscribing a client that never subscribed leaves the list unchanged.
+                m_EventSubscribers.Remove(CallbackHandler)
+            End If
+        End SyncLock
 
     End Sub
 
@@ -150,76 +156,97 @@ Friend Class StateManagerProxy
         Dim BadClients As New List(Of IStateManagerCallbacks)
 
         ' With no subscribers nothing is sent and no list is walked.
-        If m_EventSubscribers.Count = 0 Then
-            Exit Sub
-        Else
-            ' Begin returns without waiting for the client, so one slow subscriber does not delay
-            ' the rest. Only a CommunicationException thrown synchronously by Begin marks a client
-            ' as bad. Errors that surface later in the End callback are not handled by this loop.
-            For Each Subscriber As IStateManagerCallbacks In m_EventSubscribers
-                Try
-                    Subscriber.BeginOnForwardPowerLedChanged(e, Sub(ar) Subscriber.EndOnForwardPowerLedChanged(ar), Nothing)
-                Catch ex As CommunicationException
-                    BadClients.Add(Subscriber)
-                End Try
-            Next
-
-            ' Removal is deferred until after the loop because removing from a List inside For
-            ' Each over that list throws InvalidOperationException.
-            If BadClients.Count > 0 Then
-                For Each BadClient As IStateManagerCallbacks In BadClients
-                    m_EventSubscribers.Remove(BadClient)
+        SyncLock m_EventSubscribers
+            If m_EventSubscribers.Count = 0 Then
+                Exit Sub
+            Else
+                ' Begin returns without waiting for the client, so one slow subscriber does not delay
+                ' the rest. A CommunicationException thrown synchronously by Begin marks a client as
+                ' bad here; one that surfaces later in the End callback is handled by EndNotification.
+                For Each Subscriber As IStateManagerCallbacks In m_EventSubscribers
+                    Try
+                        Subscriber.BeginOnForwardPowerLedChanged(e, Sub(ar) EndNotification(Subscriber, Sub() Subscriber.EndOnForwardPowerLedChanged(ar)), Nothing)
+                    Catch ex As CommunicationException
+                        BadClients.Add(Subscriber)
+                    End Try
                 Next
+
+                ' Removal is deferred until after the loop because removing from a List inside For
+                ' Each over that list throws InvalidOperationException.
+                If BadClients.Count > 0 Then
+                    For Each BadClient As IStateManagerCallbacks In BadClients
+                        m_EventSubscribers.Remove(BadClient)
+                    Next
+                End If
             End If
-        End If
+        End SyncLock
     End Sub
 
     Private Sub m_StateManager_ReflectedPowerLedChanged(ByVal sender As Object, ByVal e As PowerLedEventArgs) Handles m_StateManager.ReflectedPowerLedChanged
         'Maintain a list of home-brewed async exceptions (or disconnected clients)
         Dim BadClients As New List(Of IStateManagerCallbacks)
 
-        If m_EventSubscribers.Count = 0 Then
-            Exit Sub
-        Else
-            ' This follows the same delivery and pruning rules as the forward power handler.
-            For Each Subscriber As IStateManagerCallbacks In m_EventSubscribers
-                Try
-                    Subscriber.BeginOnReflectedPowerLedChanged(e, Sub(ar) Subscriber.EndOnReflectedPowerLedChanged(ar), Nothing)
-                Catch ex As CommunicationException
-                    BadClients.Add(Subscriber)
-                End Try
-            Next
-
-            If BadClients.Count > 0 Then
-                For Each BadClient As IStateManagerCallbacks In BadClients
-                    m_EventSubscribers.Remove(BadClient)
+        SyncLock m_EventSubscribers
+            If m_EventSubscribers.Count = 0 Then
+                Exit Sub
+            Else
+                ' This follows the same delivery and pruning rules as the forward power handler.
+                For Each Subscriber As IStateManagerCallbacks In m_EventSubscribers
+                    Try
+                        Subscriber.BeginOnReflectedPowerLedChanged(e, Sub(ar) EndNotification(Subscriber, Sub() Subscriber.EndOnReflectedPowerLedChanged(ar)), Nothing)
+                    Catch ex As CommunicationException
+                        BadClients.Add(Subscriber)
+                    End Try
                 Next
+
+                If BadClients.Count > 0 Then
+                    For Each BadClient As IStateManagerCallbacks In BadClients
+                        m_EventSubscribers.Remove(BadClient)
+                    Next
+                End If
             End If
-        End If
+        End SyncLock
     End Sub
 
     Private Sub m_StateManager_StateChanged(ByVal sender As Object, ByVal e As EventArgs) Handles m_StateManager.StateChanged
         'Maintain a list of home-brewed async exceptions (or disconnected clients)
         Dim BadClients As New List(Of IStateManagerCallbacks)
 
-        If m_EventSubscribers.Count = 0 Then
-            Exit Sub
-        Else
-            ' This follows the same delivery and pruning rules as the forward power handler.
-            For Each Subscriber As IStateManagerCallbacks In m_EventSubscribers
-                Try
-                    Subscriber.BeginOnStateChanged(Sub(ar) Subscriber.EndOnStateChanged(ar), Nothing)
-                Catch ex As CommunicationException
-                    BadClients.Add(Subscriber)
-                End Try
-            Next
-
-            If BadClients.Count > 0 Then
-                For Each BadClient As IStateManagerCallbacks In BadClients
-                    m_EventSubscribers.Remove(BadClient)
+        SyncLock m_EventSubscribers
+            If m_EventSubscribers.Count = 0 Then
+                Exit Sub
+            Else
+                ' This follows the same delivery and pruning rules as the forward power handler.
+                For Each Subscriber As IStateManagerCallbacks In m_EventSubscribers
+                    Try
+                        Subscriber.BeginOnStateChanged(Sub(ar) EndNotification(Subscriber, Sub() Subscriber.EndOnStateChanged(ar)), Nothing)
+                    Catch ex As CommunicationException
+                        BadClients.Add(Subscriber)
+                    End Try
                 Next
+
+                If BadClients.Count > 0 Then
+                    For Each BadClient As IStateManagerCallbacks In BadClients
+                        m_EventSubscribers.Remove(BadClient)
+                    Next
+                End If
             End If
-        End If
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' Ends one notification on the thread that completed it. A client that went away or timed out
+    ''' while the notification was in flight is dropped, as Begin's failures are, instead of the
+    ''' exception ending the service's process.
+    ''' </summary>
+    Private Sub EndNotification(ByVal Subscriber As IStateManagerCallbacks, ByVal EndCall As Action)
+        Try
+            EndCall()
+        Catch ex As Exception When TypeOf ex Is CommunicationException OrElse TypeOf ex Is TimeoutException
+            SyncLock m_EventSubscribers
+                m_EventSubscribers.Remove(Subscriber)
+            End SyncLock
+        End Try
     End Sub
 
 End Class

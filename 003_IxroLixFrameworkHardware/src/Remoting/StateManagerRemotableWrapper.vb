@@ -72,6 +72,7 @@ Public Class StateManagerRemotableWrapper
             TempProxy = TempWrapper.m_ChannelFactory.CreateChannel
         Catch exRefused As System.Net.Sockets.SocketException
             ' Under Mono CreateChannel already connects, so a server that cannot be reached shows here.
+            TempWrapper.m_ChannelFactory.Abort()
             Return Nothing
         End Try
         'Wire up the Faulted handler for the factory and channel
@@ -87,9 +88,12 @@ Public Class StateManagerRemotableWrapper
             TempWrapper.m_Proxy.SubscribeEvents()
         Catch exNoServer As EndpointNotFoundException
             ' Nothing means the server could not be reached or did not answer in time, and callers
-            ' must check for it. Other exceptions propagate to the caller.
+            ' must check for it. Other exceptions propagate to the caller. Aborting the factory
+            ' also aborts the channel it made.
+            TempWrapper.m_ChannelFactory.Abort()
             Return Nothing
         Catch exTimeout As TimeoutException
+            TempWrapper.m_ChannelFactory.Abort()
             Return Nothing
         End Try
         Return TempWrapper
@@ -112,21 +116,25 @@ Public Class StateManagerRemotableWrapper
             'Remove the Faulted handler for the factory and channel
             RemoveHandler CType(Me.m_Proxy, ICommunicationObject).Faulted, AddressOf ChannelFaultedHandler
             ' Close on a faulted channel throws, so unsubscribing and closing happen only on an
-            ' open, unfaulted channel. The Faulted handler is removed first so that closing does
-            ' not raise ChannelFault.
+            ' open, unfaulted channel; any other is aborted. The Faulted handler is removed first
+            ' so that closing does not raise ChannelFault.
             If CType(Me.m_Proxy, ICommunicationObject).State = CommunicationState.Opened And Not m_Faulted Then
                 'Unsubscribe our events
                 m_Proxy.UnsubscribeEvents()
                 'Close our binding
                 CType(Me.m_Proxy, ICommunicationObject).Close()
+            Else
+                CType(Me.m_Proxy, ICommunicationObject).Abort()
             End If
             'Free our binding reference
             Me.m_Proxy = Nothing
             'Close off the ChannelFactory (must do this by hand since we're
             'calling CreateChannel ourselves and managing the factory
             If Me.m_ChannelFactory.State = CommunicationState.Opened And Not m_Faulted Then
-                ' The same rule applies as for the channel: a faulted factory is not closed.
+                ' The same rule applies as for the channel: a faulted factory is aborted, not closed.
                 Me.m_ChannelFactory.Close()
+            Else
+                Me.m_ChannelFactory.Abort()
             End If
             'Free our factory reference
             Me.m_ChannelFactory = Nothing
