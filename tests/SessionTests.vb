@@ -138,8 +138,15 @@ Public Class SessionTests
 
         Dialog = OpenConfiguration()
         Assert.Equal("RTS ON", m_Program.OnUI(Function() Dialog.cboPowerOnMechanism.SelectedItem))
-        m_Program.OnUI(Sub() Dialog.cmdCancel.PerformClick())
+        ' With remote power on checked and no mechanism chosen, OK keeps the saved mechanism.
+        m_Program.OnUI(Sub()
+                           Dialog.cboCOMPort.Items.Add("COM250")
+                           Dialog.cboCOMPort.SelectedItem = "COM250"
+                           Dialog.cboPowerOnMechanism.SelectedItem = Nothing
+                           Dialog.cmdOK.PerformClick()
+                       End Sub)
         WaitUntilClosed(Of ConfigurationDialog)()
+        Assert.Equal(0, StoredSettings.GetInt32("RemotePowerOnMechanism", -1))
     End Sub
 
     <Fact>
@@ -223,10 +230,15 @@ Public Class SessionTests
         Dim Connection As VELDANIA2000Connection = ConnectAmplifier()
         Receive(Connection, "U" & ChrW(8) & ChrW(4))
         Receive(Connection, "I5")
+        ' The readings reach the panel off its UI thread, and the meters are redrawn on that thread.
+        Dim UIThreadId As Integer = m_Program.OnUI(Function() Threading.Thread.CurrentThread.ManagedThreadId)
+        Dim RedrawnOn As New Concurrent.ConcurrentBag(Of Integer)
+        m_Program.OnUI(Sub() AddHandler Panel.meterForwardPower.Invalidated, Sub(s, e) RedrawnOn.Add(Threading.Thread.CurrentThread.ManagedThreadId))
         Connection.DecodeMessages(New Byte() {&H88, &HA4})
         SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Panel.ledOperate.State = LedStatus.On AndAlso Panel.ledProtection.State = LedStatus.On AndAlso
                                                                     Panel.ledHeater.State = LedStatus.On AndAlso Panel.ledStandby.State = LedStatus.Off AndAlso Panel.ledPower.State = LedStatus.On AndAlso
                                                                     Panel.meterForwardPower.Level = 8 AndAlso Panel.meterReflectedPower.Level = 4))
+        Assert.Equal({UIThreadId}, RedrawnOn.Distinct)
         SessionFixture.WaitFor(Function() ShowsOnDisplay("£C¬¬¬¬¬________ STBY", "13.700-13.800 A3 USR"))
     End Sub
 
@@ -276,7 +288,7 @@ Public Class SessionTests
     Public Sub AllowingRemoteConnectionsServesTheStateManagerToAClient()
         Dim Address As New EndpointAddress("net.tcp://localhost:18873/VELDANIA2000StateManager")
         ' With nothing listening yet the client gets Nothing, for Session to offer Retry Connection.
-        Assert.Null(StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(SecurityMode.None), Address))
+        Assert.Null(StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(), Address))
         Dim Dialog As ConfigurationDialog = OpenConfiguration()
         m_Program.OnUI(Sub()
                            Dialog.cboCOMPort.Items.Add("COM250")
@@ -288,7 +300,7 @@ Public Class SessionTests
         SessionFixture.WaitFor(Function() m_Program.Get("m_WCFHost") IsNot Nothing)
 
         ' A client connects as Session does in Remote mode.
-        Dim Client As StateManagerRemotableWrapper = StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(SecurityMode.None), Address)
+        Dim Client As StateManagerRemotableWrapper = StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(), Address)
         Assert.NotNull(Client)
         ' Mono's WCF breaks the channel at the server's first change notification (README), so the
         ' client here reads and drives the server without one.
@@ -300,6 +312,17 @@ Public Class SessionTests
         Assert.Equal(MeasurementMetricType.VSWR, Client.State.MetricA)
         ' Under Mono closing the channel waits for its timeout (README), so the client aborts it.
         CType(Client.Proxy, ICommunicationObject).Abort()
+
+        ' Taking Allow Remote Connections off stops the server.
+        Dialog = OpenConfiguration()
+        m_Program.OnUI(Sub()
+                           Dialog.cboCOMPort.Items.Add("COM250")
+                           Dialog.cboCOMPort.SelectedItem = "COM250"
+                           Dialog.chkAllowRemoteConnections.Checked = False
+                           Dialog.cmdOK.PerformClick()
+                       End Sub)
+        SessionFixture.WaitFor(Function() m_Program.Get("m_WCFHost") Is Nothing)
+        Assert.Null(StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(), Address))
     End Sub
 
 End Class

@@ -112,12 +112,13 @@ Public Class ConfigurationDialog
 
 		' The port is only checked and stored while its box is enabled. Otherwise the saved port
 		' stays as it was.
+		Dim Port As Integer
 		If txtNetworkPort.Enabled Then
-			If Not (IsNumeric(txtNetworkPort.Text)) Or txtNetworkPort.Text.Trim = "" Then
+			If Not (Integer.TryParse(txtNetworkPort.Text, Port)) Or txtNetworkPort.Text.Trim = "" Then
 				MsgBox("You must enter a numeric value for the Remote Port", MsgBoxStyle.Exclamation, "Warning")
 				Return False
 			Else
-				SystemConfiguration.Instance.VELDANIAConfiguration.RemoteConnectionPort = CInt(txtNetworkPort.Text)
+				SystemConfiguration.Instance.VELDANIAConfiguration.RemoteConnectionPort = Port
 			End If
 		End If
 
@@ -146,9 +147,9 @@ Public Class ConfigurationDialog
 		End If
 		SystemConfiguration.Instance.VELDANIAConfiguration.SupportsRemotePowerOn = chkRemotePowerOnEnabled.Checked
 
-		' The mechanism is only stored while remote power on is checked. Otherwise the previous
-		' mechanism is kept.
-		If chkRemotePowerOnEnabled.Checked Then
+		' The mechanism is only stored while remote power on is checked and a mechanism is selected.
+		' Otherwise the previous mechanism is kept.
+		If chkRemotePowerOnEnabled.Checked AndAlso cboPowerOnMechanism.SelectedItem IsNot Nothing Then
 			Dim selecteditem As String = cboPowerOnMechanism.SelectedItem.ToString
 			Select Case selecteditem
 				Case "DTR ON"

@@ -363,10 +363,19 @@ Public Class ControlPanelMini
 
 
     Private Sub ForwardPowerLedChangedHandler(ByVal sender As Object, ByVal e As Framework.Hardware.PowerLedEventArgs)
+        ' The readings come on the state manager's threads, so the meters are set on the UI thread.
+        If Me.InvokeRequired = True Then
+            Me.Invoke(New EventHandler(Of Framework.Hardware.PowerLedEventArgs)(AddressOf ForwardPowerLedChangedHandler), sender, e)
+            Return
+        End If
         ' The forward meter has LevelMax 16, made of 11 green then 5 red LEDs.
         meterForwardPower.Level = e.Level
     End Sub
     Private Sub ReflectedPowerLedChangedHandler(ByVal sender As Object, ByVal e As Framework.Hardware.PowerLedEventArgs)
+        If Me.InvokeRequired = True Then
+            Me.Invoke(New EventHandler(Of Framework.Hardware.PowerLedEventArgs)(AddressOf ReflectedPowerLedChangedHandler), sender, e)
+            Return
+        End If
         ' The reflected meter has LevelMax 8, made of 7 green then 1 red LED.
         meterReflectedPower.Level = e.Level
     End Sub

@@ -325,12 +325,21 @@ Partial Public Class ControlPanelMini
     End Sub
 
     Private Sub ForwardPowerLedChangedHandler(ByVal sender As Object, ByVal e As PowerLedEventArgs)
+        ' The readings come on the state manager's threads, so the meters are set on the UI thread.
+        If Me.InvokeRequired Then
+            Me.Invoke(New EventHandler(Of PowerLedEventArgs)(AddressOf ForwardPowerLedChangedHandler), sender, e)
+            Return
+        End If
         ' The forward meter was set up in the designer with LevelMax 16, and the reflected meter
         ' with LevelMax 8.
         meterForwardPower.Level = e.Level
     End Sub
 
     Private Sub ReflectedPowerLedChangedHandler(ByVal sender As Object, ByVal e As PowerLedEventArgs)
+        If Me.InvokeRequired Then
+            Me.Invoke(New EventHandler(Of PowerLedEventArgs)(AddressOf ReflectedPowerLedChangedHandler), sender, e)
+            Return
+        End If
         meterReflectedPower.Level = e.Level
     End Sub
 

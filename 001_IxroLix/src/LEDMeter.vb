@@ -406,11 +406,11 @@ Imports System.Drawing.Drawing2D
             ' numbered m_calcPeak, counting from 1, and nothing when m_calcPeak is 0.
             If (IndexA < m_calcValue) Or ((IndexA + 1) = m_calcPeak And m_ShowPeak) Then
                 If IndexA < m_LedCount1 Then
-                    ' First-zone lit LEDs use a fixed green-to-dark-green gradient.
+                    ' First-zone lit LEDs use a gradient from their colour to dark green.
                     Using linearBrush As LinearGradientBrush = New LinearGradientBrush( _
                         New Point(Rec.Left, Rec.Top), _
                         New Point(Rec.Right + 5, Rec.Bottom), _
-                        Color.FromArgb(63, 255, 63), _
+                        m_LedColorOn1, _
                         Color.FromArgb(0, 60, 0))
 
                         g.FillRectangle(linearBrush, Rec)
@@ -420,11 +420,11 @@ Imports System.Drawing.Drawing2D
                         g.FillRectangle(myBrush, Rec)
                     End Using
                 Else
-                    ' Last-zone lit LEDs use a fixed red-to-dark-red gradient.
+                    ' Last-zone lit LEDs use a gradient from their colour to dark red.
                     Using linearBrush As LinearGradientBrush = New LinearGradientBrush( _
                         New Point(Rec.Left, Rec.Top), _
                         New Point(Rec.Right + 5, Rec.Bottom), _
-                        Color.FromArgb(255, 63, 63), _
+                        m_LedColorOn3, _
                         Color.FromArgb(60, 0, 0))
 
                         g.FillRectangle(linearBrush, Rec)

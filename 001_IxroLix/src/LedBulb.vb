@@ -103,6 +103,7 @@ Public Class LedBulb
 	Protected Overrides Sub OnMove(ByVal e As System.EventArgs)
 		'causes recalculation of the visible region
 		RecreateHandle()
+		MyBase.OnMove(e)
 	End Sub
 
 	''' <summary>

@@ -206,7 +206,8 @@ Friend Class Session
         If Not Me.m_ControlPanel Is Nothing Then
             If SystemConfiguration.Instance.VELDANIAConfiguration.ControlPanelType <> Me.m_CurrentControlPanelType Then
                 Me.m_ControlPanel.Close()
-                Me.m_ControlPanel.Dispose()
+                ' A shown panel's FormClosed has already disposed of it and cleared the field.
+                If Not Me.m_ControlPanel Is Nothing Then Me.m_ControlPanel.Dispose()
                 Me.m_ControlPanel = Nothing
             End If
         End If
@@ -244,11 +245,11 @@ Friend Class Session
             Dim WCFBinding As System.ServiceModel.Channels.Binding
             Select Case SystemConfiguration.Instance.VELDANIAConfiguration.RemoteConnectionMethod
                 Case "TCP"
-                    WCFBinding = New NetTcpBinding(SecurityMode.None)
+                    WCFBinding = New NetTcpBinding()
                 Case "HTTP"
                     WCFBinding = New WSDualHttpBinding()
                 Case Else
-                    WCFBinding = New NetTcpBinding(SecurityMode.None)
+                    WCFBinding = New NetTcpBinding()
             End Select
 
             ' Try and connect to remoting EndPoint
@@ -332,8 +333,8 @@ Friend Class Session
     Private Sub StopWCFServer()
         If Not Me.m_WCFHost Is Nothing Then
 
-            ' Stop the host
-            Me.m_WCFHost.Close()
+            ' Stop the host (a faulted host can only be aborted)
+            If Me.m_WCFHost.State = CommunicationState.Faulted Then Me.m_WCFHost.Abort() Else Me.m_WCFHost.Close()
             Me.m_WCFHost = Nothing
 
             ' Notify the user
@@ -358,14 +359,16 @@ Friend Class Session
         EndPoint &= "localhost:"
         EndPoint &= SystemConfiguration.Instance.VELDANIAConfiguration.RemoteConnectionPort.ToString()
 
+        ' The bindings' default security, as the client uses: callers are authenticated with their
+        ' Windows account and the messages are signed and encrypted.
         Dim WCFBinding As ServiceModel.Channels.Binding
         Select Case SystemConfiguration.Instance.VELDANIAConfiguration.RemoteConnectionMethod
             Case "TCP"
-                WCFBinding = New NetTcpBinding(SecurityMode.None)
+                WCFBinding = New NetTcpBinding()
             Case "HTTP"
-                WCFBinding = New WSDualHttpBinding(WSDualHttpSecurityMode.None)
+                WCFBinding = New WSDualHttpBinding()
             Case Else
-                WCFBinding = New NetTcpBinding(SecurityMode.None)
+                WCFBinding = New NetTcpBinding()
         End Select
 
         Me.m_WCFHost = New ServiceHost(Me.m_StateManager.Proxy, New Uri() {New Uri(EndPoint)})
@@ -439,11 +442,14 @@ Friend Class Session
                             RestartNeeded = True
                         End If
                         ' Based on our checks - is a restart of the remote connection required?
-                        If RestartNeeded Then
+                        If RestartNeeded And SystemConfiguration.Instance.VELDANIAConfiguration.AllowRemoteConnections Then
                             ' Restart the WCF server - deliberately dont call DestroyStateManager since this
                             ' can generate a channel fault triggering our code to restart - leading to a non-visible
                             ' connect and disconnect
                             Me.StartWCFServer()
+                        Else
+                            ' Remote connections are not allowed: stop the server, if one is running
+                            Me.StopWCFServer()
                         End If
                     End If
                 End If
