@@ -37,6 +37,21 @@ Public Class SessionTests
         Return m_Program.WaitForForm(Of ConfigurationDialog)()
     End Function
 
+    ''' <summary>
+    ''' Opens Configuration..., chooses the port as a Windows machine would list it, makes Change
+    ''' and chooses OK.
+    ''' </summary>
+    Private Sub SaveConfiguration(ByVal Change As Action(Of ConfigurationDialog))
+        Dim Dialog As ConfigurationDialog = OpenConfiguration()
+        m_Program.OnUI(Sub()
+                           Dialog.cboCOMPort.Items.Add("COM250")
+                           Dialog.cboCOMPort.SelectedItem = "COM250"
+                           Change(Dialog)
+                           Dialog.cmdOK.PerformClick()
+                       End Sub)
+        WaitUntilClosed(Of ConfigurationDialog)()
+    End Sub
+
     Private Sub WaitUntilClosed(Of T As Form)()
         SessionFixture.WaitFor(Function() m_Program.OnUI(Function() Not Application.OpenForms.OfType(Of T).Any))
     End Sub
@@ -136,16 +151,11 @@ Public Class SessionTests
         Assert.Equal(0, StoredSettings.GetInt32("RemotePowerOnMechanism", -1))
         Assert.Equal(RemotePowerOnSystem.RTS, CType(SessionFixture.Settings.RemotePowerOnMechanism, RemotePowerOnSystem))
 
-        Dialog = OpenConfiguration()
-        Assert.Equal("RTS ON", m_Program.OnUI(Function() Dialog.cboPowerOnMechanism.SelectedItem))
         ' With remote power on checked and no mechanism chosen, OK keeps the saved mechanism.
-        m_Program.OnUI(Sub()
-                           Dialog.cboCOMPort.Items.Add("COM250")
-                           Dialog.cboCOMPort.SelectedItem = "COM250"
-                           Dialog.cboPowerOnMechanism.SelectedItem = Nothing
-                           Dialog.cmdOK.PerformClick()
-                       End Sub)
-        WaitUntilClosed(Of ConfigurationDialog)()
+        SaveConfiguration(Sub(Shown)
+                              Assert.Equal("RTS ON", Shown.cboPowerOnMechanism.SelectedItem)
+                              Shown.cboPowerOnMechanism.SelectedItem = Nothing
+                          End Sub)
         Assert.Equal(0, StoredSettings.GetInt32("RemotePowerOnMechanism", -1))
     End Sub
 
@@ -289,14 +299,10 @@ Public Class SessionTests
         Dim Address As New EndpointAddress("net.tcp://localhost:18873/VELDANIA2000StateManager")
         ' With nothing listening yet the client gets Nothing, for Session to offer Retry Connection.
         Assert.Null(StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(), Address))
-        Dim Dialog As ConfigurationDialog = OpenConfiguration()
-        m_Program.OnUI(Sub()
-                           Dialog.cboCOMPort.Items.Add("COM250")
-                           Dialog.cboCOMPort.SelectedItem = "COM250"
-                           Dialog.chkAllowRemoteConnections.Checked = True
-                           Dialog.txtNetworkPort.Text = "18873"
-                           Dialog.cmdOK.PerformClick()
-                       End Sub)
+        SaveConfiguration(Sub(Shown)
+                              Shown.chkAllowRemoteConnections.Checked = True
+                              Shown.txtNetworkPort.Text = "18873"
+                          End Sub)
         SessionFixture.WaitFor(Function() m_Program.Get("m_WCFHost") IsNot Nothing)
 
         ' A client connects as Session does in Remote mode.
@@ -314,13 +320,7 @@ Public Class SessionTests
         CType(Client.Proxy, ICommunicationObject).Abort()
 
         ' Taking Allow Remote Connections off stops the server.
-        Dialog = OpenConfiguration()
-        m_Program.OnUI(Sub()
-                           Dialog.cboCOMPort.Items.Add("COM250")
-                           Dialog.cboCOMPort.SelectedItem = "COM250"
-                           Dialog.chkAllowRemoteConnections.Checked = False
-                           Dialog.cmdOK.PerformClick()
-                       End Sub)
+        SaveConfiguration(Sub(Shown) Shown.chkAllowRemoteConnections.Checked = False)
         SessionFixture.WaitFor(Function() m_Program.Get("m_WCFHost") Is Nothing)
         Assert.Null(StateManagerRemotableWrapper.ConnectStateManagerWrapper(New NetTcpBinding(), Address))
     End Sub
