@@ -114,7 +114,7 @@ Public Class ConfigurationDialog
 		' stays as it was.
 		Dim Port As Integer
 		If txtNetworkPort.Enabled Then
-			If Not (Integer.TryParse(txtNetworkPort.Text, Port)) Or txtNetworkPort.Text.Trim = "" Then
+			If Not (Integer.TryParse(txtNetworkPort.Text, Port)) Then
 				MsgBox("You must enter a numeric value for the Remote Port", MsgBoxStyle.Exclamation, "Warning")
 				Return False
 			Else
