@@ -167,13 +167,12 @@ Public Class RS232Port
         ' the array is empty and handlers still receive an event.
         Dim ReceivedBytes(m_Port.BytesToRead - 1) As Byte
         m_Port.Read(ReceivedBytes, 0, ReceivedBytes.Length)
-        Dim ASCIIEncoding As New System.Text.ASCIIEncoding
         ' ASCII decoding turns bytes above 127 into '?'. For example, byte 0xC4 becomes "?" in
         ' StringData, while ByteData keeps 0xC4.
-        Dim ReceivedString As String = ASCIIEncoding.GetString(ReceivedBytes)
+        Dim ReceivedString As String = System.Text.Encoding.ASCII.GetString(ReceivedBytes)
         ' SerialPort raises DataReceived on its own worker thread, so handlers run off the UI
         ' thread.
-        RaiseEvent DataReceived(Me, New RS232DataReceivedEventArgs(ReceivedString, ReceivedBytes.Clone))
+        RaiseEvent DataReceived(Me, New RS232DataReceivedEventArgs(ReceivedString, ReceivedBytes))
     End Sub
 
     Private Sub m_Port_ErrorReceived(ByVal sender As Object, ByVal e As System.IO.Ports.SerialErrorReceivedEventArgs) Handles m_Port.ErrorReceived
