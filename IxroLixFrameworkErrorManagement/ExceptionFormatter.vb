@@ -207,10 +207,9 @@ Class ExceptionFormatter
 
         ' One dictionary is reused for each table. Dictionary.Add throws on a repeated key, so
         ' every label within one table must be distinct.
-        Dim RetVal As New Dictionary(Of String, String)
+        Dim Rows As New Dictionary(Of String, String)
         Dim SystemInformation As String
         Dim TempString As String
-        Dim TempString2 As String
         Dim WindowsIdentityName As String = ""
         Dim AuthenticationType As String = ""
         Dim BaseStartTag As String
@@ -230,10 +229,10 @@ Class ExceptionFormatter
             " - Experienced an unhandled error</FONT><br /><br/>"
 
         'Get the system info:
-        RetVal.Add("Date Generated", CleanHTML(DateAndTime.Now.ToLongDateString & " " & Now.ToLongTimeString))
+        Rows.Add("Date Generated", CleanHTML(DateAndTime.Now.ToLongDateString & " " & Now.ToLongTimeString))
         ' This is the same value a separate GetCrashHash call on this exception returns, so the
         ' report can be matched to a hash recorded elsewhere.
-        RetVal.Add("Crash Hash", GetCrashHash(Ex))
+        Rows.Add("Crash Hash", GetCrashHash(Ex))
 
         ' Each probe has its own Try, so one unreadable value cannot abort the report. A
         ' SecurityException gives the permission text, and any other error gives the access text.
@@ -244,7 +243,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("System Version", CleanHTML(VersionNumber))
+        Rows.Add("System Version", CleanHTML(VersionNumber))
 
         Try
             TempString = Environment.MachineName
@@ -253,7 +252,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Machine Name", CleanHTML(TempString))
+        Rows.Add("Machine Name", CleanHTML(TempString))
 
         Try
             TempString = Environment.OSVersion.ToString
@@ -262,7 +261,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("OS Platform", CleanHTML(TempString))
+        Rows.Add("OS Platform", CleanHTML(TempString))
 
         Try
             TempString = Environment.CommandLine.ToString
@@ -271,7 +270,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Command Line", CleanHTML(TempString))
+        Rows.Add("Command Line", CleanHTML(TempString))
 
         Try
             TempString = Environment.CurrentDirectory.ToString
@@ -280,7 +279,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Current Directory", CleanHTML(TempString))
+        Rows.Add("Current Directory", CleanHTML(TempString))
 
         Try
             TempString = Environment.ExitCode.ToString
@@ -289,7 +288,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Process Exit Code", CleanHTML(TempString))
+        Rows.Add("Process Exit Code", CleanHTML(TempString))
 
         Try
             TempString = Environment.HasShutdownStarted.ToString
@@ -298,7 +297,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Has Shutdown Started", CleanHTML(TempString))
+        Rows.Add("Has Shutdown Started", CleanHTML(TempString))
 
         Try
             TempString = Environment.SystemDirectory
@@ -307,7 +306,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("System Directory", CleanHTML(TempString))
+        Rows.Add("System Directory", CleanHTML(TempString))
 
         Try
             ' TickCount is milliseconds since start-up held in an Int32. After about 24.9 days it
@@ -318,7 +317,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("System Tick Count", CleanHTML(TempString))
+        Rows.Add("System Tick Count", CleanHTML(TempString))
 
         Try
             TempString = Environment.UserDomainName.ToString
@@ -327,7 +326,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Network Domain Name", CleanHTML(TempString))
+        Rows.Add("Network Domain Name", CleanHTML(TempString))
 
         Try
             TempString = Environment.UserInteractive.ToString
@@ -336,7 +335,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Is User Interactive", CleanHTML(TempString))
+        Rows.Add("Is User Interactive", CleanHTML(TempString))
 
         Try
             TempString = Environment.UserName.ToString
@@ -345,7 +344,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("User Name", CleanHTML(TempString))
+        Rows.Add("User Name", CleanHTML(TempString))
 
         Try
             TempString = Environment.Version.ToString
@@ -354,7 +353,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Version", CleanHTML(TempString))
+        Rows.Add("Version", CleanHTML(TempString))
 
         Try
             ' The working set is in bytes, so 52428800 means 50 MB.
@@ -364,16 +363,16 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Working Set", CleanHTML(TempString))
+        Rows.Add("Working Set", CleanHTML(TempString))
 
         Try
-            TempString2 = Thread.CurrentPrincipal.Identity.Name
+            TempString = Thread.CurrentPrincipal.Identity.Name
         Catch ex1 As Security.SecurityException
-            TempString2 = RES_EXCEPTIONMANAGEMENT_PERMISSION_DENIED
+            TempString = RES_EXCEPTIONMANAGEMENT_PERMISSION_DENIED
         Catch
-            TempString2 = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
+            TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Thread Identity", CleanHTML(TempString2))
+        Rows.Add("Thread Identity", CleanHTML(TempString))
 
         Try
             TempString = Thread.CurrentPrincipal.Identity.IsAuthenticated.ToString
@@ -382,7 +381,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Thread Identity Is Authenticated", CleanHTML(TempString))
+        Rows.Add("Thread Identity Is Authenticated", CleanHTML(TempString))
 
         Try
             ' An unnamed thread gives Nothing, which CleanHTML turns into an empty cell.
@@ -392,7 +391,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Thread Name", CleanHTML(TempString))
+        Rows.Add("Thread Name", CleanHTML(TempString))
 
         Try
             WindowsIdentityName = WindowsIdentity.GetCurrent.Name
@@ -401,7 +400,7 @@ Class ExceptionFormatter
         Catch
             WindowsIdentityName = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity", CleanHTML(WindowsIdentityName))
+        Rows.Add("Windows Identity", CleanHTML(WindowsIdentityName))
 
         Try
             AuthenticationType = _
@@ -411,7 +410,7 @@ Class ExceptionFormatter
         Catch
             AuthenticationType = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Authentication Type", CleanHTML(AuthenticationType))
+        Rows.Add("Windows Identity Authentication Type", CleanHTML(AuthenticationType))
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsAnonymous.ToString
@@ -420,7 +419,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is Anonymous", CleanHTML(TempString))
+        Rows.Add("Windows Identity Is Anonymous", CleanHTML(TempString))
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsAuthenticated.ToString
@@ -429,7 +428,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is Authenticated", CleanHTML(TempString))
+        Rows.Add("Windows Identity Is Authenticated", CleanHTML(TempString))
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsGuest.ToString
@@ -438,7 +437,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is Guest", CleanHTML(TempString))
+        Rows.Add("Windows Identity Is Guest", CleanHTML(TempString))
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsSystem.ToString
@@ -447,7 +446,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is System", CleanHTML(TempString))
+        Rows.Add("Windows Identity Is System", CleanHTML(TempString))
 
         Try
             TempString = AppDomain.CurrentDomain.FriendlyName
@@ -456,7 +455,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("App Domain Name", CleanHTML(TempString))
+        Rows.Add("App Domain Name", CleanHTML(TempString))
 
         'Separator bar:
         SystemInformation = _
@@ -465,7 +464,7 @@ Class ExceptionFormatter
         ' The table is rendered to a string here, before the dictionary is cleared and reused
         ' below.
         SystemInformation = _
-            SystemInformation & CollectionToHtmlTable(RetVal)
+            SystemInformation & CollectionToHtmlTable(Rows)
 
         'Get the system's stacktrace:
         Try
@@ -477,13 +476,13 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Clear()
-        RetVal.Add("System Stack Trace", CleanHTML(TempString))
+        Rows.Clear()
+        Rows.Add("System Stack Trace", CleanHTML(TempString))
 
         SystemInformation = _
             SystemInformation & "<br/>" & BaseStartTag.Replace("<!--HEADER-->", "System Stack Trace")
         SystemInformation = _
-            SystemInformation & CollectionToHtmlTable(RetVal)
+            SystemInformation & CollectionToHtmlTable(Rows)
 
         'Get the exception information for the whole tree:
         SystemInformation = _
@@ -502,10 +501,9 @@ Class ExceptionFormatter
             ByVal SystemName As String, _
             ByVal VersionNumber As String _
             ) As String
-        Dim RetVal As New Dictionary(Of String, String)
+        Dim Rows As New Dictionary(Of String, String)
         Dim SystemInformation As String
         Dim TempString As String
-        Dim TempString2 As String
         Dim WindowsIdentityName As String = ""
         Dim AuthenticationType As String = ""
 
@@ -513,8 +511,8 @@ Class ExceptionFormatter
             SystemName & " - Experienced an unhandled error" & vbCrLf
 
         'Get the system info:
-        RetVal.Add("Date Generated", DateAndTime.Now.ToLongDateString & " " & Now.ToLongTimeString)
-        RetVal.Add("Crash Hash", GetCrashHash(Ex))
+        Rows.Add("Date Generated", DateAndTime.Now.ToLongDateString & " " & Now.ToLongTimeString)
+        Rows.Add("Crash Hash", GetCrashHash(Ex))
 
         Try
             TempString = VersionNumber
@@ -523,7 +521,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("System Version", VersionNumber)
+        Rows.Add("System Version", VersionNumber)
 
         Try
             TempString = Environment.MachineName
@@ -532,7 +530,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Machine Name", TempString)
+        Rows.Add("Machine Name", TempString)
 
         Try
             TempString = Environment.OSVersion.ToString
@@ -541,7 +539,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("OS Platform", TempString)
+        Rows.Add("OS Platform", TempString)
 
         Try
             TempString = Environment.CommandLine.ToString
@@ -550,7 +548,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Command Line", TempString)
+        Rows.Add("Command Line", TempString)
 
         Try
             TempString = Environment.CurrentDirectory.ToString
@@ -559,7 +557,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Current Directory", TempString)
+        Rows.Add("Current Directory", TempString)
 
         Try
             TempString = Environment.ExitCode.ToString
@@ -568,7 +566,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Process Exit Code", TempString)
+        Rows.Add("Process Exit Code", TempString)
 
         Try
             TempString = Environment.HasShutdownStarted.ToString
@@ -577,7 +575,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Has Shutdown Started", TempString)
+        Rows.Add("Has Shutdown Started", TempString)
 
         Try
             TempString = Environment.SystemDirectory
@@ -586,7 +584,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("System Directory", TempString)
+        Rows.Add("System Directory", TempString)
 
         Try
             TempString = Environment.TickCount.ToString
@@ -595,7 +593,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("System Tick Count", TempString)
+        Rows.Add("System Tick Count", TempString)
 
         Try
             TempString = Environment.UserDomainName.ToString
@@ -604,7 +602,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Network Domain Name", TempString)
+        Rows.Add("Network Domain Name", TempString)
 
         Try
             TempString = Environment.UserInteractive.ToString
@@ -613,7 +611,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Is User Interactive", TempString)
+        Rows.Add("Is User Interactive", TempString)
 
         Try
             TempString = Environment.UserName.ToString
@@ -622,7 +620,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("User Name", TempString)
+        Rows.Add("User Name", TempString)
 
         Try
             TempString = Environment.Version.ToString
@@ -631,7 +629,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Version", TempString)
+        Rows.Add("Version", TempString)
 
         Try
             TempString = Environment.WorkingSet.ToString
@@ -640,16 +638,16 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Working Set", TempString)
+        Rows.Add("Working Set", TempString)
 
         Try
-            TempString2 = Thread.CurrentPrincipal.Identity.Name
+            TempString = Thread.CurrentPrincipal.Identity.Name
         Catch ex1 As Security.SecurityException
-            TempString2 = RES_EXCEPTIONMANAGEMENT_PERMISSION_DENIED
+            TempString = RES_EXCEPTIONMANAGEMENT_PERMISSION_DENIED
         Catch
-            TempString2 = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
+            TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Thread Identity", TempString2)
+        Rows.Add("Thread Identity", TempString)
 
         Try
             TempString = Thread.CurrentPrincipal.Identity.IsAuthenticated.ToString
@@ -658,7 +656,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Thread Identity Is Authenticated", TempString)
+        Rows.Add("Thread Identity Is Authenticated", TempString)
 
         Try
             ' An unnamed thread gives Nothing, which shows as "* Unknown *" here rather than as an
@@ -669,7 +667,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Thread Name", TempString)
+        Rows.Add("Thread Name", TempString)
 
         Try
             WindowsIdentityName = WindowsIdentity.GetCurrent.Name
@@ -678,7 +676,7 @@ Class ExceptionFormatter
         Catch
             WindowsIdentityName = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity", WindowsIdentityName)
+        Rows.Add("Windows Identity", WindowsIdentityName)
 
         Try
             AuthenticationType = _
@@ -688,7 +686,7 @@ Class ExceptionFormatter
         Catch
             AuthenticationType = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Authentication Type", AuthenticationType)
+        Rows.Add("Windows Identity Authentication Type", AuthenticationType)
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsAnonymous.ToString
@@ -697,7 +695,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is Anonymous", TempString)
+        Rows.Add("Windows Identity Is Anonymous", TempString)
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsAuthenticated.ToString
@@ -706,7 +704,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is Authenticated", TempString)
+        Rows.Add("Windows Identity Is Authenticated", TempString)
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsGuest.ToString
@@ -715,7 +713,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is Guest", TempString)
+        Rows.Add("Windows Identity Is Guest", TempString)
 
         Try
             TempString = WindowsIdentity.GetCurrent.IsSystem.ToString
@@ -724,7 +722,7 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("Windows Identity Is System", TempString)
+        Rows.Add("Windows Identity Is System", TempString)
 
         Try
             TempString = AppDomain.CurrentDomain.FriendlyName
@@ -733,13 +731,13 @@ Class ExceptionFormatter
         Catch
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
-        RetVal.Add("App Domain Name", TempString)
+        Rows.Add("App Domain Name", TempString)
 
         SystemInformation = _
             SystemInformation & "System Information" & vbCrLf
 
         SystemInformation = _
-            SystemInformation & CollectionToPlainTextTable(RetVal)
+            SystemInformation & CollectionToPlainTextTable(Rows)
 
         'Get the system's stacktrace:
         Try
@@ -750,12 +748,12 @@ Class ExceptionFormatter
             TempString = RES_EXCEPTIONMANAGEMENT_INFOACCESS_EXCEPTION
         End Try
         ' Cleared only after the system table has been written out above.
-        RetVal.Clear()
-        RetVal.Add("System Stack Trace", TempString)
+        Rows.Clear()
+        Rows.Add("System Stack Trace", TempString)
         SystemInformation = _
             SystemInformation & vbCrLf
         SystemInformation = _
-            SystemInformation & CollectionToPlainTextTable(RetVal)
+            SystemInformation & CollectionToPlainTextTable(Rows)
 
         'Get the exception information for the whole tree:
         SystemInformation = _
@@ -777,7 +775,7 @@ Class ExceptionFormatter
 
         Dim Properties() As Reflection.PropertyInfo
         Dim Item As Reflection.PropertyInfo
-        Dim RetVal As New Dictionary(Of String, String)
+        Dim Rows As New Dictionary(Of String, String)
         Dim ExceptionInformation As String
         Dim Additional As System.Collections.Specialized.NameValueCollection
         Dim de As DictionaryEntry
@@ -804,7 +802,7 @@ Class ExceptionFormatter
             ExceptionInformation & "<FONT face=""Arial"" size=""4"" color=""orange"">" & _
             "Error - " & CleanHTML(Ex.Message()) & "</FONT><br /><br />"
 
-        RetVal.Add("Exception Type", CleanHTML(Ex.GetType.FullName))
+        Rows.Add("Exception Type", CleanHTML(Ex.GetType.FullName))
 
         ' Reads every public property of the runtime type, so derived exceptions show their extra
         ' fields. Message appears in this table as well as in the heading.
@@ -815,7 +813,7 @@ Class ExceptionFormatter
             If Item.Name <> "InnerException" And Item.Name <> "StackTrace" Then
                 ' A property whose value is Nothing still gets a row, left blank.
                 If Item.GetValue(Ex, Nothing) Is Nothing Then
-                    RetVal.Add(Item.Name, CleanHTML(""))
+                    Rows.Add(Item.Name, CleanHTML(""))
                 Else
                     If Item.Name = "AdditionalInformation" Then
                         If Item.GetValue(Ex, Nothing) IsNot Nothing Then
@@ -827,12 +825,12 @@ Class ExceptionFormatter
                             If Additional.Count > 0 Then
                                 CollectionCount = Additional.Count - 1
                                 For i = 0 To CollectionCount
-                                    RetVal(Additional.GetKey(i) & "") = CleanHTML(Additional.Item(i))
+                                    Rows(Additional.GetKey(i) & "") = CleanHTML(Additional.Item(i))
                                 Next
                             End If
                         End If
                     Else
-                        RetVal.Add(Item.Name, CleanHTML(Item.GetValue(Ex, Nothing).ToString))
+                        Rows.Add(Item.Name, CleanHTML(Item.GetValue(Ex, Nothing).ToString))
                     End If
 
                 End If
@@ -841,20 +839,20 @@ Class ExceptionFormatter
 
         ExceptionInformation = _
             ExceptionInformation & BaseStartTag.Replace("<!--HEADER-->", "Exception Information")
-        ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(RetVal)
+        ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(Rows)
 
         'Extra data:
         If Ex.Data IsNot Nothing Then
             ExceptionInformation = ExceptionInformation & "<br/>"
             ExceptionInformation = ExceptionInformation & BaseStartTag.Replace("<!--HEADER-->", "Exception Data")
 
-            RetVal.Clear()
+            Rows.Clear()
 
             For Each de In Ex.Data
-                RetVal.Add(de.Key.ToString(), CleanHTML(Convert.ToString(de.Value)))
+                Rows.Add(de.Key.ToString(), CleanHTML(Convert.ToString(de.Value)))
             Next
 
-            ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(RetVal)
+            ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(Rows)
 
         End If
 
@@ -862,12 +860,12 @@ Class ExceptionFormatter
         ' left out.
         If Ex.StackTrace IsNot Nothing Then
             'Exception stack trace
-            RetVal.Clear()
-            RetVal.Add("StackTrace", CleanHTML(Ex.StackTrace))
+            Rows.Clear()
+            Rows.Add("StackTrace", CleanHTML(Ex.StackTrace))
             ExceptionInformation = ExceptionInformation & "<br/>"
             ExceptionInformation = ExceptionInformation & BaseStartTag.Replace("<!--HEADER-->", "Stack Trace")
 
-            ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(RetVal)
+            ExceptionInformation = ExceptionInformation & CollectionToHtmlTable(Rows)
         End If
 
 
@@ -894,7 +892,7 @@ Class ExceptionFormatter
 
         Dim Properties() As Reflection.PropertyInfo
         Dim Item As Reflection.PropertyInfo
-        Dim RetVal As New Dictionary(Of String, String)
+        Dim Rows As New Dictionary(Of String, String)
         Dim ExceptionInformation As String
         Dim Additional As System.Collections.Specialized.NameValueCollection
         Dim de As DictionaryEntry
@@ -908,14 +906,14 @@ Class ExceptionFormatter
         ExceptionInformation = ExceptionInformation & _
             "Error - " & Ex.Message() & vbCrLf
 
-        RetVal.Add("Exception Type", Ex.GetType.FullName)
+        Rows.Add("Exception Type", Ex.GetType.FullName)
 
         Properties = Ex.GetType.GetProperties
         For Each Item In Properties
             ' InnerException and StackTrace are handled after the table, as in the HTML version.
             If Item.Name <> "InnerException" And Item.Name <> "StackTrace" Then
                 If Item.GetValue(Ex, Nothing) Is Nothing Then
-                    RetVal.Add(Item.Name, "")
+                    Rows.Add(Item.Name, "")
                 Else
                     If Item.Name = "AdditionalInformation" Then
                         If Item.GetValue(Ex, Nothing) IsNot Nothing Then
@@ -924,12 +922,12 @@ Class ExceptionFormatter
                             If Additional.Count > 0 Then
                                 CollectionCount = Additional.Count - 1
                                 For i = 0 To CollectionCount
-                                    RetVal(Additional.GetKey(i) & "") = Additional.Item(i)
+                                    Rows(Additional.GetKey(i) & "") = Additional.Item(i)
                                 Next
                             End If
                         End If
                     Else
-                        RetVal.Add(Item.Name, Item.GetValue(Ex, Nothing).ToString)
+                        Rows.Add(Item.Name, Item.GetValue(Ex, Nothing).ToString)
                     End If
 
                 End If
@@ -940,30 +938,30 @@ Class ExceptionFormatter
             ExceptionInformation & "Exception Information" & vbCrLf
 
 
-        ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(RetVal)
+        ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(Rows)
 
         'Extra data:
         If Ex.Data IsNot Nothing Then
             ExceptionInformation = ExceptionInformation & "Exception Data" & vbCrLf
 
-            RetVal.Clear()
+            Rows.Clear()
 
             For Each de In Ex.Data
-                RetVal.Add(de.Key.ToString(), Convert.ToString(de.Value))
+                Rows.Add(de.Key.ToString(), Convert.ToString(de.Value))
             Next
 
-            ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(RetVal)
+            ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(Rows)
 
         End If
 
         If Ex.StackTrace IsNot Nothing Then
             'Exception stack trace
-            RetVal.Clear()
-            RetVal.Add("StackTrace", Ex.StackTrace)
+            Rows.Clear()
+            Rows.Add("StackTrace", Ex.StackTrace)
             ExceptionInformation = ExceptionInformation & vbCrLf
             ExceptionInformation = ExceptionInformation & "Stack Trace" & vbCrLf
 
-            ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(RetVal)
+            ExceptionInformation = ExceptionInformation & CollectionToPlainTextTable(Rows)
         End If
 
 
