@@ -106,7 +106,7 @@ Class ExceptionFormatter
         For Each pair In Collection
 
             RetVal = RetVal & "<TR valign=""top"" bgcolor=""#EEEEEE"">" & _
-                BaseTableTag.Replace("<!--VALUE-->", HttpUtility.HtmlEncode(pair.Key.ToString)) & " "
+                BaseTableTag.Replace("<!--VALUE-->", HttpUtility.HtmlEncode(pair.Key)) & " "
 
             ' Values run through CleanHTML are never Nothing. This branch only shows for values
             ' added without it.
@@ -116,7 +116,7 @@ Class ExceptionFormatter
                         "</tr> "
             Else
                 RetVal = RetVal & _
-                    BaseTableTag.Replace("<!--VALUE-->", pair.Value.ToString) & _
+                    BaseTableTag.Replace("<!--VALUE-->", pair.Value) & _
                         "</tr> "
             End If
 
@@ -184,8 +184,7 @@ Class ExceptionFormatter
 
         If HTML.Length <> 0 Then
             'Restore line breaks:
-            HTML = HTML.Replace(vbCrLf, "<br />") _
-                .Replace(" ", " ")
+            HTML = HTML.Replace(vbCrLf, "<br />")
         Else
             HTML = ""
         End If
