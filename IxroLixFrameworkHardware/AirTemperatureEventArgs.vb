@@ -8,10 +8,6 @@ Public Class AirTemperatureEventArgs
   Inherits EventArgs
 
 #Region "Private Member Variables"
-  ''' <summary>
-  ''' Declared as m_Bars but used as m_bars below; Visual Basic names ignore case, so both refer
-  ''' to this one field.
-  ''' </summary>
   Private m_Bars As Integer
 #End Region
 
@@ -23,7 +19,7 @@ Public Class AirTemperatureEventArgs
   ''' <remarks></remarks>
   Public Sub New(ByVal bars As Integer)
     ' The value is a bar count from the amplifier display, not degrees.
-    m_bars = bars
+    m_Bars = bars
   End Sub
 #End Region
 
@@ -36,10 +32,10 @@ Public Class AirTemperatureEventArgs
   ''' <remarks></remarks>
   Public Property Bars() As Integer
     Get
-      Return m_bars
+      Return m_Bars
     End Get
     Set(ByVal value As Integer)
-      m_bars = value
+      m_Bars = value
     End Set
   End Property
 #End Region

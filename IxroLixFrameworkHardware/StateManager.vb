@@ -275,7 +275,7 @@ Public Class StateManager
         RefreshStatus()
     End Sub
 
-    Private Sub m_Connection_StandByModeOn(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_Connection.StandbyModeOn
+    Private Sub m_Connection_StandbyModeOn(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_Connection.StandbyModeOn
         ' The flag is counted only while the probe from DetermineOperateMode is running.
         If m_DeterminingOperateMode Then
             m_DOM_StandbyMessageReceived = True
