@@ -8,12 +8,12 @@ Friend NotInheritable Class Constants
   Friend Const LOWEST_PCCONTROLLER_ADDRESS As Integer = 112
   Friend Const HIGHEST_PCCONTROLLER_ADDRESS As Integer = 127
   Friend Const FORWARD_POWER_LED_MESSAGE_LOWESTVALUE As Integer = 128 '&H80
-  Friend Const FORWARD_POWER_LED_MESSAGE_HIGESTVALUE As Integer = 144 '&H90
+  Friend Const FORWARD_POWER_LED_MESSAGE_HIGHESTVALUE As Integer = 144 '&H90
   ''' <summary>
   ''' Bytes 145 to 159 fall in neither LED range.
   ''' </summary>
   Friend Const REFLECTED_POWER_LED_MESSAGE_LOWESTVALUE As Integer = 160
-  Friend Const REFLECTED_POWER_LED_MESSAGE_HIGESTVALUE As Integer = 168
+  Friend Const REFLECTED_POWER_LED_MESSAGE_HIGHESTVALUE As Integer = 168
   Friend Const ACOMNETWORK_BROADCAST_ADDRESS As Integer = 255
 
   Private Sub New()

@@ -350,7 +350,7 @@ Public Class VELDANIA2000Connection
         End Get
         Set(ByVal value As Integer)
             ' If the Number is less than 0x40 or greater than 0x4F then throw an errror
-            If value < &H40 Or value > &H4F Then
+            If value < Constants.LOWEST_AMPLIFIER_ADDRESS Or value > Constants.HIGHEST_AMPLIFIER_ADDRESS Then
                 ' This is the same range HandleMessageBroadcastID accepts as an amplifier
                 ' source address.
                 Throw New ArgumentOutOfRangeException("value", "The VELDANIA2000A Network Address must be between 0x40 (Hex) and 0x4F (Hex)")
@@ -372,7 +372,7 @@ Public Class VELDANIA2000Connection
         End Get
         Set(ByVal value As Integer)
             ' If the Number is less than 0x70 or greater than 0x7F then throw an errror
-            If value < &H70 Or value > &H7F Then
+            If value < Constants.LOWEST_PCCONTROLLER_ADDRESS Or value > Constants.HIGHEST_PCCONTROLLER_ADDRESS Then
                 ' ProcessMessages drops any message whose destination is neither this value
                 ' nor 0xFF, so amplifier replies must be addressed here.
                 Throw New ArgumentOutOfRangeException("value", "The VELDANIA Connection Network Address must be between 0x70 (Hex) and 0x7F (Hex)")
@@ -495,7 +495,7 @@ Public Class VELDANIA2000Connection
         ' Cycle though the selected data
         For i = 0 To m_Buffer.GetUpperBound(0)
             ' Look for single-frame messages first
-            If m_Buffer(i) >= &H80 And m_Buffer(i) <= &H90 Or m_Buffer(i) >= &HA0 And m_Buffer(i) <= &HA8 Then
+            If m_Buffer(i) >= Constants.FORWARD_POWER_LED_MESSAGE_LOWESTVALUE And m_Buffer(i) <= Constants.FORWARD_POWER_LED_MESSAGE_HIGHESTVALUE Or m_Buffer(i) >= Constants.REFLECTED_POWER_LED_MESSAGE_LOWESTVALUE And m_Buffer(i) <= Constants.REFLECTED_POWER_LED_MESSAGE_HIGHESTVALUE Then
                 ' A Single-frame message was found.
                 Dim coreData(0) As Byte
                 ' Bytes 0x80–0x90 and 0xA0–0xA8 are whole messages on their own. And binds
@@ -876,13 +876,11 @@ Public Class VELDANIA2000Connection
         Dim Text As String
         ' Assigning the Double quotient to an Integer rounds half to even: 69 / 2 = 34.5 gives
         ' 34 and "-34V", while 71 / 2 = 35.5 gives 36. The minus sign is always added.
-        Dim i4 As Integer = value / 2
+        Dim Volts As Integer = value / 2
 
-        Text = "-" & i4.ToString() & "V"
+        Text = "-" & Volts.ToString() & "V"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.Bias
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.Bias, Text))
 
     End Sub
 
@@ -901,13 +899,11 @@ Public Class VELDANIA2000Connection
         Dim Text As String
         ' The two values are multiplied, not joined into one 16-bit number. 100 and 50 give
         ' 100 * 50 * 0.16 / 1000 = 0.80, shown as "0.80kW".
-        Dim d2 As Double = (((valueMSB * valueLSB) * 0.16 / 1000))
+        Dim Kilowatts As Double = (((valueMSB * valueLSB) * 0.16 / 1000))
 
-        Text = d2.ToString("0.00") & "kW"
+        Text = Kilowatts.ToString("0.00") & "kW"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.DCInput
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.DCInput, Text))
 
     End Sub
 
@@ -925,13 +921,11 @@ Public Class VELDANIA2000Connection
         Dim Text As String
         ' Drive power grows with the square of the reading: 64 gives 64 * 64 / 512 = 8, shown
         ' as "8W". The quotient is rounded half to even into the Integer.
-        Dim i4 As Integer = ((value * value) / 512)
+        Dim Watts As Integer = ((value * value) / 512)
 
-        Text = i4.ToString() & "W"
+        Text = Watts.ToString() & "W"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.Drive
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.Drive, Text))
 
     End Sub
 
@@ -950,13 +944,11 @@ Public Class VELDANIA2000Connection
         ' Four nibbles form a 16-bit value, most significant first. '0','7','0','8' gives
         ' 0x0708 = 1800, doubled to 3600 and shown as "3600kHz". The "0000" format pads
         ' results below 1000 to four digits.
-        Dim i4 As Integer = (value * 2)
+        Dim Kilohertz As Integer = (value * 2)
 
-        Text = i4.ToString("0000") & "kHz"
+        Text = Kilohertz.ToString("0000") & "kHz"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.Frequency
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.Frequency, Text))
 
     End Sub
 
@@ -974,13 +966,11 @@ Public Class VELDANIA2000Connection
         Dim Text As String
         ' The squared reading over 16 is in watts, then divided by 1000 for kW. 160 gives
         ' 25600 / 16 = 1600 W, shown as "1.60kW".
-        Dim d2 As Double = ((value * value) / 16 / 1000)
+        Dim Kilowatts As Double = ((value * value) / 16 / 1000)
 
-        Text = d2.ToString("0.00") & "kW"
+        Text = Kilowatts.ToString("0.00") & "kW"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.ForwardPower
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.ForwardPower, Text))
 
     End Sub
 
@@ -997,13 +987,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is sixteenths of a volt: 200 gives 12.5, shown as "12.5V".
-        Dim d2 As Double = value / 16
+        Dim Volts As Double = value / 16
 
-        Text = d2.ToString("0.0") & "V"
+        Text = Volts.ToString("0.0") & "V"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.FilamentVoltage
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.FilamentVoltage, Text))
 
     End Sub
 
@@ -1028,13 +1016,11 @@ Public Class VELDANIA2000Connection
         Else
             ' This is the gain in dB of the squared ratio times 32. valueA 32 and valueB 16
             ' give 1024 / 16 / 16 * 32 = 128, and 10 * log10(128) = 21.07, shown as "21.1dB".
-            Dim sd2 As Double = (10 * Math.Log10((valueA * valueA) / valueB / valueB * 32))
-            Text = sd2.ToString("0.0") & "dB"
+            Dim Decibels As Double = (10 * Math.Log10((valueA * valueA) / valueB / valueB * 32))
+            Text = Decibels.ToString("0.0") & "dB"
         End If
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.PowerGain
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.PowerGain, Text))
 
     End Sub
 
@@ -1051,13 +1037,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is steps of 16 V: 180 gives 2880 V, shown as "2.88kV".
-        Dim d2 As Double = (value * 16) / 1000
+        Dim Kilovolts As Double = (value * 16) / 1000
 
-        Text = d2.ToString("0.00") & "kV"
+        Text = Kilovolts.ToString("0.00") & "kV"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.HV
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.HV, Text))
 
     End Sub
 
@@ -1074,13 +1058,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is sixteenths of an ampere: 40 gives 2.5, shown as "2.5A".
-        Dim d2 As Double = value / 16
+        Dim Amperes As Double = value / 16
 
-        Text = d2.ToString("0.0") & "A"
+        Text = Amperes.ToString("0.0") & "A"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.IFFrontTube
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.IFFrontTube, Text))
 
     End Sub
 
@@ -1097,13 +1079,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' Same scaling as the front tube, in sixteenths of an ampere.
-        Dim d2 As Double = value / 16
+        Dim Amperes As Double = value / 16
 
-        Text = d2.ToString("0.0") & "A"
+        Text = Amperes.ToString("0.0") & "A"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.IFRearTube
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.IFRearTube, Text))
 
     End Sub
 
@@ -1120,13 +1100,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is tenths of a milliampere: 25 gives "2.5mA".
-        Dim d2 As Double = value / 10
+        Dim Milliamperes As Double = value / 10
 
-        Text = d2.ToString("0.0") & "mA"
+        Text = Milliamperes.ToString("0.0") & "mA"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.GridCurrent
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.GridCurrent, Text))
 
     End Sub
 
@@ -1143,13 +1121,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is steps of 10 mA: 50 gives 500, shown with two decimals as "500.00mA".
-        Dim d2 As Double = (value * 10)
+        Dim Milliamperes As Double = (value * 10)
 
-        Text = d2.ToString("0.00") & "mA"
+        Text = Milliamperes.ToString("0.00") & "mA"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.PlateCurrent
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.PlateCurrent, Text))
 
     End Sub
 
@@ -1166,13 +1142,9 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The reading is used unscaled, so 30 is shown as "30mA".
-        Dim i2 As Integer = value
+        Text = value.ToString() & "mA"
 
-        Text = i2.ToString() & "mA"
-
-        Dim r As MeasurementMetricType = MeasurementMetricType.ScreenCurrent
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.ScreenCurrent, Text))
 
     End Sub
 
@@ -1190,13 +1162,11 @@ Public Class VELDANIA2000Connection
         Dim Text As String
         ' This is reading * 10 / 8 volts, rounded half to even into the Integer. 184 gives 230
         ' and "230V", and 185 gives 231.25 and 231.
-        Dim i4 As Integer = ((value * 10) / 8)
+        Dim Volts As Integer = ((value * 10) / 8)
 
-        Text = i4.ToString() & "V"
+        Text = Volts.ToString() & "V"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.MainsVoltage
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.MainsVoltage, Text))
 
     End Sub
 
@@ -1213,13 +1183,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is steps of 12 V: 200 gives 2400 V, shown as "2.40kV".
-        Dim d2 As Double = (value * 12) / 1000
+        Dim Kilovolts As Double = (value * 12) / 1000
 
-        Text = d2.ToString("0.00") & "kV"
+        Text = Kilovolts.ToString("0.00") & "kV"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.PlateRFVoltage
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.PlateRFVoltage, Text))
 
     End Sub
 
@@ -1238,13 +1206,11 @@ Public Class VELDANIA2000Connection
         ' This is the squared reading over 100, rounded half to even. 58 gives 3364 / 100 =
         ' 33.64 and "34W". Error 0x30 applies Math.Floor to the same formula and reports 33
         ' for the same reading.
-        Dim i4 As Integer = ((value * value) / 100)
+        Dim Watts As Integer = ((value * value) / 100)
 
-        Text = i4.ToString() & "W"
+        Text = Watts.ToString() & "W"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.ReflectedPower
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.ReflectedPower, Text))
 
     End Sub
 
@@ -1261,13 +1227,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' The unit is steps of 2 V: 150 gives "300V".
-        Dim i2 As Integer = (value * 2)
+        Dim Volts As Integer = (value * 2)
 
-        Text = i2.ToString() & "V"
+        Text = Volts.ToString() & "V"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.ScreenVoltage
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.ScreenVoltage, Text))
 
     End Sub
 
@@ -1285,13 +1249,11 @@ Public Class VELDANIA2000Connection
         Dim Text As String
         ' The offset is 136 (0x88, the same offset error codes 0x15 and 0x16 use) with steps
         ' of 2, so 160 gives (160 - 136) * 2 = 48. Readings below 136 give negative values.
-        Dim i2 As Integer = ((value - 136) * 2)
+        Dim Degrees As Integer = ((value - 136) * 2)
 
-        Text = i2.ToString() & "£C"
+        Text = Degrees.ToString() & "£C"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.FrontTubeTemp
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.FrontTubeTemp, Text))
 
     End Sub
 
@@ -1308,13 +1270,11 @@ Public Class VELDANIA2000Connection
         ' Message processing
         Dim Text As String
         ' Same conversion as the front tube: 144 gives 16.
-        Dim i2 As Integer = ((value - 136) * 2)
+        Dim Degrees As Integer = ((value - 136) * 2)
 
-        Text = i2.ToString() & "£C"
+        Text = Degrees.ToString() & "£C"
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.RearTubeTemp
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.RearTubeTemp, Text))
 
 
     End Sub
@@ -1342,20 +1302,18 @@ Public Class VELDANIA2000Connection
             ' Example: valueA 40 and valueB 20 give (100 + 20) / (100 - 20) = 1.5, shown as
             ' "1.50". When 2.5 * valueA equals a non-zero valueB, the Double division gives
             ' positive infinity, which falls into "Too High".
-            Dim sd2 As Double = (((2.5 * valueA) + valueB) / ((2.5 * valueA) - valueB))
+            Dim Ratio As Double = (((2.5 * valueA) + valueB) / ((2.5 * valueA) - valueB))
             ' Ratios above 9.8 are replaced by text rather than a number.
-            If sd2 > 9.8 Then
+            If Ratio > 9.8 Then
                 Text = "Too High"
 
             Else
-                Text = sd2.ToString("0.00")
+                Text = Ratio.ToString("0.00")
             End If
 
         End If
 
-        Dim r As MeasurementMetricType = MeasurementMetricType.VSWR
-
-        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(r, Text))
+        RaiseEvent MeasurementMetricUpdated(Me, New MeasurementMetricUpdatedEventArgs(MeasurementMetricType.VSWR, Text))
     End Sub
 
 #End Region
@@ -1428,7 +1386,7 @@ Public Class VELDANIA2000Connection
             ' The timer is stopped before the state changes and the event, so
             ' ConnectionTimeout does not follow a successful detection. The amplifier's source
             ' address becomes the destination of all later frames.
-            If Message.SourceAddress >= &H40 And Message.SourceAddress <= &H4F Then
+            If Message.SourceAddress >= Constants.LOWEST_AMPLIFIER_ADDRESS And Message.SourceAddress <= Constants.HIGHEST_AMPLIFIER_ADDRESS Then
                 ' An VELDANIA2000 has been detected.
                 m_TimeoutTimer.Stop()
 
@@ -1457,11 +1415,11 @@ Public Class VELDANIA2000Connection
         ' Test to see if anyone is subscribed to the ReflectedPowerLEDUpdated event
         If Not ReflectedPowerLedUpdatedEvent Is Nothing Then
             ' Decode the message
-            Dim ee As New PowerLedEventArgs(Message.Parameters(0) - &HA0)
+            Dim Args As New PowerLedEventArgs(Message.Parameters(0) - Constants.REFLECTED_POWER_LED_MESSAGE_LOWESTVALUE)
 
             ' Test to see if anyone is subscribed to the ReflectedPowerLEDUpdated event
             If Not ReflectedPowerLedUpdatedEvent Is Nothing Then
-                RaiseEvent ReflectedPowerLedUpdated(Me, ee)
+                RaiseEvent ReflectedPowerLedUpdated(Me, Args)
             End If
         End If
 
@@ -1476,11 +1434,11 @@ Public Class VELDANIA2000Connection
         ' Test to see if anyone is subscribed to the ForwardPowerLEDUpdated event
         If Not ForwardPowerLedUpdatedEvent Is Nothing Then
             ' Decode the message
-            Dim ee As New PowerLedEventArgs(Message.Parameters(0) - &H80)
+            Dim Args As New PowerLedEventArgs(Message.Parameters(0) - Constants.FORWARD_POWER_LED_MESSAGE_LOWESTVALUE)
 
             ' Test to see if anyone is subscribed to the ForwardPowerLEDUpdated event
             If Not ForwardPowerLedUpdatedEvent Is Nothing Then
-                RaiseEvent ForwardPowerLedUpdated(Me, ee)
+                RaiseEvent ForwardPowerLedUpdated(Me, Args)
             End If
         End If
 
@@ -1495,8 +1453,8 @@ Public Class VELDANIA2000Connection
     Private Sub HandleMessageCurrentSegmentInfo(ByVal Message As VELDANIAMessage)
         If Not BandFrequencyChangedEvent Is Nothing Then
             ' Get the Band Segment
-            Dim value1 As Integer = (Message.MessageData(4) - 48) * 16 + (Message.MessageData(5) - 48)
-            Dim Segment As BandSegment = BandSegment.GetSegment(value1)
+            Dim SegmentID As Integer = (Message.MessageData(4) - 48) * 16 + (Message.MessageData(5) - 48)
+            Dim Segment As BandSegment = BandSegment.GetSegment(SegmentID)
 
             ' Get the Antenna Number
             Dim AntennaNumber As Integer = (Message.MessageData(6) - 48)
@@ -1519,13 +1477,13 @@ Public Class VELDANIA2000Connection
         ' The bar count is one digit character minus '0'. 13, the highest accepted, arrives as
         ' '=' (61). It is decoded and checked even with no AirTemperatureChanged handler, so a
         ' larger value always throws VeldaniaMessageException.
-        Dim i As Integer = Message.Parameters(0) - 48
+        Dim Bars As Integer = Message.Parameters(0) - 48
 
         ' Validate the Parameters
-        If i <= 13 Then
+        If Bars <= 13 Then
             ' Test to see if anyone is subscribed to the AirTemperatureChanged event
             If Not AirTemperatureChangedEvent Is Nothing Then
-                RaiseEvent AirTemperatureChanged(Me, New AirTemperatureEventArgs(i))
+                RaiseEvent AirTemperatureChanged(Me, New AirTemperatureEventArgs(Bars))
             End If
         Else
             ' Invalid Bars Setting
@@ -1554,13 +1512,13 @@ Public Class VELDANIA2000Connection
 
             ' Parameters(3) is the sensor flag: 'L' means Light, 'D' means Dark, and anything
             ' else throws.
-            Dim st As String = Chr(Message.Parameters(3))
-            If st = "L" Then
+            Dim SensorFlag As String = Chr(Message.Parameters(3))
+            If SensorFlag = "L" Then
                 Sensor = MotorSensorState.Light
-            ElseIf st = "D" Then
+            ElseIf SensorFlag = "D" Then
                 Sensor = MotorSensorState.Dark
             Else
-                Throw New VeldaniaMessageException("Unknown sensor setting received from response message A, sensor flag should be either L or D but the value " & st & " was received")
+                Throw New VeldaniaMessageException("Unknown sensor setting received from response message A, sensor flag should be either L or D but the value " & SensorFlag & " was received")
 
             End If
 
@@ -1588,14 +1546,14 @@ Public Class VELDANIA2000Connection
             Dim Sensor As MotorSensorState
             ' Byte 6 is the sensor flag: 'L' means Light, 'D' means Dark, and anything else
             ' throws.
-            Dim st As String = Chr(Message.MessageData(6))
+            Dim SensorFlag As String = Chr(Message.MessageData(6))
 
-            If st = "L" Then
+            If SensorFlag = "L" Then
                 Sensor = MotorSensorState.Light
-            ElseIf st = "D" Then
+            ElseIf SensorFlag = "D" Then
                 Sensor = MotorSensorState.Dark
             Else
-                Throw New VeldaniaMessageException("Unknown sensor setting received from response message B, sensor flag should be either L or D but the value " & st & " was received")
+                Throw New VeldaniaMessageException("Unknown sensor setting received from response message B, sensor flag should be either L or D but the value " & SensorFlag & " was received")
 
             End If
 
@@ -1622,13 +1580,13 @@ Public Class VELDANIA2000Connection
             Dim Sensor As MotorSensorState
 
             ' Byte 6 is the sensor flag, decoded as for the load motor.
-            Dim st As String = Chr(Message.MessageData(6))
-            If st = "L" Then
+            Dim SensorFlag As String = Chr(Message.MessageData(6))
+            If SensorFlag = "L" Then
                 Sensor = MotorSensorState.Light
-            ElseIf st = "D" Then
+            ElseIf SensorFlag = "D" Then
                 Sensor = MotorSensorState.Dark
             Else
-                Throw New VeldaniaMessageException("Unknown sensor setting received from response message C, sensor flag should be either L or D but the value " & st & " was received")
+                Throw New VeldaniaMessageException("Unknown sensor setting received from response message C, sensor flag should be either L or D but the value " & SensorFlag & " was received")
 
             End If
 
@@ -1649,7 +1607,7 @@ Public Class VELDANIA2000Connection
 
             Dim OperateLedStatus As LedStatus = LedStatus.Off
             Dim StandbyLedStatus As LedStatus = LedStatus.Off
-            Dim PLateHV1LedStatus As LedStatus = LedStatus.Off
+            Dim PlateHV1LedStatus As LedStatus = LedStatus.Off
             Dim PlateHV2LedStatus As LedStatus = LedStatus.Off
             Dim IGLedStatus As LedStatus = LedStatus.Off
             Dim AlarmLedStatus As LedStatus = LedStatus.Off
@@ -1681,9 +1639,9 @@ Public Class VELDANIA2000Connection
             If (Message.MessageData(4) And 1) = 0 Then
                 ' Bit 0 of byte 4 selects between the two Plate HV LEDs. Clear turns HV1 on
                 ' and set turns HV2 on, so exactly one of them is on.
-                PLateHV1LedStatus = LedStatus.On
+                PlateHV1LedStatus = LedStatus.On
             Else
-                PLateHV1LedStatus = LedStatus.Off
+                PlateHV1LedStatus = LedStatus.Off
 
             End If
 
@@ -1712,7 +1670,7 @@ Public Class VELDANIA2000Connection
 
             End If
 
-            RaiseEvent LEDStatusUpdate(Me, New LEDStatusEventArgs(AlarmLedStatus, PLateHV1LedStatus, StandbyLedStatus, OperateLedStatus, IGLedStatus, PlateHV2LedStatus))
+            RaiseEvent LEDStatusUpdate(Me, New LEDStatusEventArgs(AlarmLedStatus, PlateHV1LedStatus, StandbyLedStatus, OperateLedStatus, IGLedStatus, PlateHV2LedStatus))
         End If
 
     End Sub
@@ -2107,7 +2065,7 @@ Public Class VELDANIA2000Connection
     ''' </summary>
     Public Sub StartMeasurement(ByVal MetricA As MeasurementMetricType, ByVal MetricB As MeasurementMetricType)
         ' Send the Message
-        If ReadyToSendMessage Then SendMessage("M" & GetMeasurmentMetricCharacter(MetricA) & GetMeasurmentMetricCharacter(MetricB))
+        If ReadyToSendMessage Then SendMessage("M" & GetMeasurementMetricCharacter(MetricA) & GetMeasurementMetricCharacter(MetricB))
 
     End Sub
 
@@ -2251,15 +2209,15 @@ Public Class VELDANIA2000Connection
     ''' 0x12A also gives "2:".
     ''' </summary>
     Private Function EncodeVELDANIAFormatNumber(ByVal Number As Integer) As String
-        ' Find the most significant 0bit
-        Dim MostSigBit As Integer = Number And &HF0
-        Dim LeastSigBit As Integer = Number And &HF
+        ' Split the number into its two nibbles
+        Dim HighNibble As Integer = Number And &HF0
+        Dim LowNibble As Integer = Number And &HF
 
-        ' Perform a Shift Right on the Most sig bit of 4 Bits
-        MostSigBit = MostSigBit \ 16
+        ' Shift the high nibble right by 4 bits
+        HighNibble = HighNibble \ 16
 
         ' Convert to ASC
-        Return Chr(MostSigBit + 48) & Chr(LeastSigBit + 48)
+        Return Chr(HighNibble + 48) & Chr(LowNibble + 48)
 
     End Function
 
@@ -2276,7 +2234,7 @@ Public Class VELDANIA2000Connection
 
     End Sub
 
-    Private Shared Function GetMeasurmentMetricCharacter(ByVal Metric As MeasurementMetricType) As String
+    Private Shared Function GetMeasurementMetricCharacter(ByVal Metric As MeasurementMetricType) As String
         ' These characters must stay in step with the Case keys in ProcessMessages, which map
         ' the same characters back to the same metrics.
         Select Case Metric
@@ -2366,25 +2324,25 @@ Public Class VELDANIA2000Connection
     ''' <remarks></remarks>
     Private Function GenerateMessageFrame(ByVal Command As String) As Byte()
         ' Create a new resizable byte array
-        Dim bb As New List(Of Byte)
+        Dim Frame As New List(Of Byte)
 
         ' Add Veldania amplifier's VELDANIA2000A Network Address to the message
-        bb.Add(m_VELDANIANetworkVELDANIA2000AAddress)
+        Frame.Add(m_VELDANIANetworkVELDANIA2000AAddress)
 
         ' Add this message's address to the message
-        bb.Add(m_VELDANIANetworkConnectionAddress)
+        Frame.Add(m_VELDANIANetworkConnectionAddress)
 
         ' Add the Command
-        For Each l In Command.ToCharArray
+        For Each Character In Command.ToCharArray
             ' Each character becomes its Asc code, one byte per character.
-            bb.Add(Asc(l))
+            Frame.Add(Asc(Character))
         Next
 
         ' Add null ending
-        bb.Add(&H0)
+        Frame.Add(&H0)
 
         ' Return the object
-        Return bb.ToArray
+        Return Frame.ToArray
 
     End Function
 
@@ -2396,26 +2354,26 @@ Public Class VELDANIA2000Connection
     ''' <remarks></remarks>
     Private Function GenerateBroadcastMessageFrame(ByVal Command As String) As Byte()
         ' Create a new resizable byte array
-        Dim bb As New List(Of Byte)
+        Dim Frame As New List(Of Byte)
 
         ' Add the broadcast Address to the message
-        bb.Add(&HFF)
+        Frame.Add(&HFF)
 
         ' Add this message's address to the message
-        bb.Add(m_VELDANIANetworkConnectionAddress)
+        Frame.Add(m_VELDANIANetworkConnectionAddress)
 
         ' Add the Command
-        For Each l In Command.ToCharArray
+        For Each Character In Command.ToCharArray
             ' Same frame layout as GenerateMessageFrame, with 0xFF in place of the amplifier
             ' address.
-            bb.Add(Asc(l))
+            Frame.Add(Asc(Character))
         Next
 
         ' Add null ending
-        bb.Add(&H0)
+        Frame.Add(&H0)
 
         ' Return the object
-        Return bb.ToArray
+        Return Frame.ToArray
 
     End Function
 

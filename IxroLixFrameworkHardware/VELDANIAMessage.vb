@@ -28,14 +28,14 @@ Friend Class VELDANIAMessage
     'Check for Interface messages
     If (m_MessageData.Length = 1) Then
 
-      If (m_MessageData(0) >= Constants.FORWARD_POWER_LED_MESSAGE_LOWESTVALUE And m_MessageData(0) <= Constants.FORWARD_POWER_LED_MESSAGE_HIGESTVALUE) Then
+      If (m_MessageData(0) >= Constants.FORWARD_POWER_LED_MESSAGE_LOWESTVALUE And m_MessageData(0) <= Constants.FORWARD_POWER_LED_MESSAGE_HIGHESTVALUE) Then
             ' Matches values 128 to 144 inclusive. Parameters shares the one-byte array, the
             ' source is 0 and the destination is broadcast 255.
             m_Parameters = m_MessageData
             m_SourceAddress = 0
             m_DestinationAddress = Constants.ACOMNETWORK_BROADCAST_ADDRESS
             m_MessageType = "FORWARDPOWERLED"
-          ElseIf (m_MessageData(0) >= Constants.REFLECTED_POWER_LED_MESSAGE_LOWESTVALUE And m_MessageData(0) <= Constants.REFLECTED_POWER_LED_MESSAGE_HIGESTVALUE) Then
+          ElseIf (m_MessageData(0) >= Constants.REFLECTED_POWER_LED_MESSAGE_LOWESTVALUE And m_MessageData(0) <= Constants.REFLECTED_POWER_LED_MESSAGE_HIGHESTVALUE) Then
             m_Parameters = m_MessageData
             m_SourceAddress = 0
             m_DestinationAddress = Constants.ACOMNETWORK_BROADCAST_ADDRESS
