@@ -46,7 +46,7 @@ Friend Class VELDANIAMessage
       Exit Sub
     End If
 
-    Dim i As Integer = 0
+    Dim FirstParameter As Integer = 0
     m_SourceAddress = m_MessageData(1)
     m_DestinationAddress = m_MessageData(0)
     ' A two-byte frame carries addresses only, so MessageType stays empty and Parameters stays
@@ -56,19 +56,19 @@ Friend Class VELDANIAMessage
     End If
 
     Dim MsgType As String = Chr(m_MessageData(2))
-    i = 3
+    FirstParameter = 3
     Select Case MsgType
       ' These letters take the following byte, where there is one, as a second type character. M
       ' does so only when the next character is also M, giving MM.
       Case "G", "W", "X", "Y"
         If (m_MessageData.Length > 3) Then
           MsgType = MsgType & Chr(m_MessageData(3))
-          i = 4
+          FirstParameter = 4
         End If
       Case "M"
         If (m_MessageData.Length > 3 AndAlso Chr(m_MessageData(3)) = "M") Then
           MsgType = MsgType & Chr(m_MessageData(3))
-          i = 4
+          FirstParameter = 4
         End If
       Case Else
     End Select
@@ -76,10 +76,11 @@ Friend Class VELDANIAMessage
     m_MessageType = MsgType
 
     If (m_MessageData.Length > 3) Then
-      ' Parameters run from index i to the end. For example, a 7-byte frame with a two-letter type
-      ' (i = 4) gives 3 parameter bytes, and a 4-byte frame gives an empty array.
-      ReDim m_Parameters((m_MessageData.Length - i) - 1)
-      Array.Copy(m_MessageData, i, m_Parameters, 0, m_Parameters.Length)
+      ' Parameters run from index FirstParameter to the end. For example, a 7-byte frame with a
+      ' two-letter type (FirstParameter = 4) gives 3 parameter bytes, and a 4-byte frame gives an
+      ' empty array.
+      ReDim m_Parameters((m_MessageData.Length - FirstParameter) - 1)
+      Array.Copy(m_MessageData, FirstParameter, m_Parameters, 0, m_Parameters.Length)
     End If
   End Sub
 #End Region
