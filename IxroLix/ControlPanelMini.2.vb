@@ -33,12 +33,12 @@ Public Class ControlPanelMini
 
     Public Sub New()
         InitializeComponent()
-        ' Move events are routed to MainForm_Move. m_CurrentLocation is the value FormClosed
+        ' Move events are routed to ControlPanelMini_Move. m_CurrentLocation is the value FormClosed
         ' writes back to configuration.
-        AddHandler Me.Move, AddressOf MainForm_Move
+        AddHandler Me.Move, AddressOf ControlPanelMini_Move
     End Sub
 
-    Private Sub MainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ControlPanelMini_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         ' m_StateManager is Nothing when Load never ran or this already ran. Unsubscribing is
         ' skipped in that case, but the location below is still saved.
         If m_StateManager Is Nothing = False Then
@@ -55,7 +55,7 @@ Public Class ControlPanelMini
     End Sub
 
 
-    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ControlPanelMini_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         ' These handlers are removed again in FormClosed. Any handler added here also needs a
         ' matching RemoveHandler there, so that the state manager never calls into a closed form.

@@ -21,14 +21,14 @@ Partial Public Class ControlPanelMini
     Public Sub New()
         InitializeComponent()
         ' Move is hooked by hand here rather than with a Handles clause.
-        AddHandler Me.Move, AddressOf MainForm_Move
+        AddHandler Me.Move, AddressOf ControlPanelMini_Move
     End Sub
 
     ''' <summary>
     ''' These handlers are detached so the session's state manager no longer calls into this closed
     ''' form.
     ''' </summary>
-    Private Sub MainForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+    Private Sub ControlPanelMini_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         If Not m_StateManager Is Nothing Then
             RemoveHandler m_StateManager.StateChanged, AddressOf StateChangedHandler
             RemoveHandler m_StateManager.ForwardPowerLedChanged, AddressOf ForwardPowerLedChangedHandler
@@ -47,11 +47,11 @@ Partial Public Class ControlPanelMini
         SystemConfiguration.Instance.VELDANIAConfiguration.Save()
     End Sub
 
-    Private Sub MainForm_Move(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ControlPanelMini_Move(ByVal sender As Object, ByVal e As System.EventArgs)
         m_CurrentLocation = Location
     End Sub
 
-    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ControlPanelMini_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' The state manager belongs to the session, not to this form. Events are attached here and
         ' detached in FormClosed.
         m_StateManager = Session.GetSession.StateManager
@@ -373,18 +373,18 @@ Partial Public Class ControlPanelMini
     Private Sub MetricAHandler(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' A click that arrives during a refresh is ignored.
         If m_DisableEvents Then Return
-        Dim c As MeasurementMetricType = CType(CType(sender, ToolStripMenuItem).Tag, MeasurementMetricType)
+        Dim Metric As MeasurementMetricType = CType(CType(sender, ToolStripMenuItem).Tag, MeasurementMetricType)
         ' The check mark moves at once, before the state manager confirms the new metric.
-        SetSelectedMetric(c, MetricAToolStripMenuItem)
-        m_StateManager.SetMetricA(c)
+        SetSelectedMetric(Metric, MetricAToolStripMenuItem)
+        m_StateManager.SetMetricA(Metric)
     End Sub
 
     Private Sub MetricBHandler(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If m_DisableEvents Then Return
-        Dim c As MeasurementMetricType = CType(CType(sender, ToolStripMenuItem).Tag, MeasurementMetricType)
+        Dim Metric As MeasurementMetricType = CType(CType(sender, ToolStripMenuItem).Tag, MeasurementMetricType)
         ' The check mark moves at once, before the state manager confirms the new metric.
-        SetSelectedMetric(c, MetricBToolStripMenuItem)
-        m_StateManager.SetMetricB(c)
+        SetSelectedMetric(Metric, MetricBToolStripMenuItem)
+        m_StateManager.SetMetricB(Metric)
     End Sub
 
     Private Sub StopMeasurementToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StopMeasurementToolStripMenuItem.Click

@@ -38,16 +38,16 @@ Imports System.Drawing.Drawing2D
         Analog
         Log10
     End Enum
-    Dim m_FormType As MeterScaleEnum
+    Dim m_MeterScale As MeterScaleEnum
 
     <Category("LED Meter"), _
     Description("Display value in analog or logarithmic scale")> _
     Public Property MeterScale() As MeterScaleEnum
         Get
-            Return m_FormType
+            Return m_MeterScale
         End Get
         Set(ByVal Value As MeterScaleEnum)
-            m_FormType = Value
+            m_MeterScale = Value
             Me.Invalidate()
         End Set
     End Property
@@ -374,7 +374,7 @@ Imports System.Drawing.Drawing2D
 
     Private Sub DrawLeds(ByVal g As Graphics)
         'calculate how many Leds to light
-        If m_FormType = MeterScaleEnum.Log10 Then
+        If m_MeterScale = MeterScaleEnum.Log10 Then
             ' "/" is floating division here. Example: Max 1000, level 100, 16 LEDs gives
             ' log10(100/100+1)*16 = 0.301*16 = 4.8, so 5 LEDs. At level = Max, log10(11) is about
             ' 1.04, so every LED is lit.
@@ -384,7 +384,7 @@ Imports System.Drawing.Drawing2D
             End If
         End If
 
-        If m_FormType = MeterScaleEnum.Analog Then
+        If m_MeterScale = MeterScaleEnum.Analog Then
             ' CInt rounds to the nearest integer, halves to even. Example: level 500 of 1000 with
             ' 16 LEDs lights 8.
             m_calcValue = CInt(m_CurrentLevel / m_Max * (m_LedCount1 + m_LedCount2 + m_LedCount3))
@@ -395,17 +395,17 @@ Imports System.Drawing.Drawing2D
             End If
         End If
 
-        For IndexA As Integer = 0 To m_LedCount1 + m_LedCount2 + m_LedCount3 - 1    'draws the leds
+        For LedIndex As Integer = 0 To m_LedCount1 + m_LedCount2 + m_LedCount3 - 1    'draws the leds
             ' The X position matches the layout in CalcSize: one leading spacing, then a
             ' width-plus-spacing step per LED.
-            Dim Rec As Rectangle = New Rectangle((Me.ClientRectangle.X + (IndexA * (m_Led.Width + m_LedSpacing)) + m_LedSpacing), _
+            Dim Rec As Rectangle = New Rectangle((Me.ClientRectangle.X + (LedIndex * (m_Led.Width + m_LedSpacing)) + m_LedSpacing), _
                                                   Me.ClientRectangle.Y + m_LedSpacing, _
                                                   m_Led.Width, _
                                                   m_Led.Height)
             ' An LED is lit if it is below the value count. The peak lights only the single LED
             ' numbered m_calcPeak, counting from 1, and nothing when m_calcPeak is 0.
-            If (IndexA < m_calcValue) Or ((IndexA + 1) = m_calcPeak And m_ShowPeak) Then
-                If IndexA < m_LedCount1 Then
+            If (LedIndex < m_calcValue) Or ((LedIndex + 1) = m_calcPeak And m_ShowPeak) Then
+                If LedIndex < m_LedCount1 Then
                     ' First-zone lit LEDs use a gradient from their colour to dark green.
                     Using linearBrush As LinearGradientBrush = New LinearGradientBrush( _
                         New Point(Rec.Left, Rec.Top), _
@@ -415,7 +415,7 @@ Imports System.Drawing.Drawing2D
 
                         g.FillRectangle(linearBrush, Rec)
                     End Using
-                ElseIf IndexA < m_LedCount1 + m_LedCount2 Then
+                ElseIf LedIndex < m_LedCount1 + m_LedCount2 Then
                     Using myBrush As SolidBrush = New SolidBrush(m_LedColorOn2)
                         g.FillRectangle(myBrush, Rec)
                     End Using
@@ -431,11 +431,11 @@ Imports System.Drawing.Drawing2D
                     End Using
                 End If
             Else
-                If IndexA < m_LedCount1 Then
+                If LedIndex < m_LedCount1 Then
                     Using myBrush As SolidBrush = New SolidBrush(m_LedColorOff1)
                         g.FillRectangle(myBrush, Rec)
                     End Using
-                ElseIf IndexA < m_LedCount1 + m_LedCount2 Then
+                ElseIf LedIndex < m_LedCount1 + m_LedCount2 Then
                     Using myBrush As SolidBrush = New SolidBrush(m_LedColorOff2)
                         g.FillRectangle(myBrush, Rec)
                     End Using
@@ -449,9 +449,8 @@ Imports System.Drawing.Drawing2D
     End Sub
 
     Private Sub DrawBorder(ByVal g As Graphics)
-        Dim Rec As Rectangle = New Rectangle(Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width, Me.ClientRectangle.Height)
         Using myBrush As SolidBrush = New SolidBrush(Me.BackColor)
-            g.FillRectangle(myBrush, Rec)
+            g.FillRectangle(myBrush, Me.ClientRectangle)
         End Using
     End Sub
 

@@ -44,7 +44,7 @@ Friend Class Session
     Private WithEvents m_ControlPanelTypeMiniMenuItem As MenuItem
 
     ' Instance id (used to name the single instance semaphore)
-    Private m_MemoryMappedID As String
+    Private m_SemaphoreID As String
 
     ' Max number of sessions (1 instance) and the global semaphore object that synchronizes numbers of instances
     Private Const MAX_SESSION_INSTANCES As Integer = 1
@@ -80,9 +80,9 @@ Friend Class Session
 
         ' Generate an instance id and a full name for the global semaphore object
         Dim instanceID As String = GetApplicationInstanceID(System.Reflection.Assembly.GetCallingAssembly)
-        Me.m_MemoryMappedID = instanceID & "Map"
-        Dim globalNamespace As String = "Local"
-        Dim instanceName As String = String.Format("{0}\{1}{2}", globalNamespace, Me.m_MemoryMappedID, Environment.UserName)
+        Me.m_SemaphoreID = instanceID & "Map"
+        Dim kernelNamespace As String = "Local"
+        Dim instanceName As String = String.Format("{0}\{1}{2}", kernelNamespace, Me.m_SemaphoreID, Environment.UserName)
 
         ' Start searching for multiple instances
         Dim SessionExists As Boolean = True
