@@ -29,7 +29,7 @@ Public Class ConfigurationDialog
 
 			' A port number already seen is not added a second time.
 			If Not ports.ContainsKey(PortNumber) Then
-				ports.Add(CInt(Port.Replace("COM", "")), Port)
+				ports.Add(PortNumber, Port)
 			End If
 		Next
 

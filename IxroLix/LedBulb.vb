@@ -22,7 +22,7 @@ Public Class LedBulb
 		SetStyle(ControlStyles.SupportsTransparentBackColor, True)
 		' Goes through the property so the dark shades are derived too; must match the
 		' DefaultValue on Color.
-		Color = System.Drawing.Color.FromArgb(CType(255, Byte), CType(153, Byte), CType(255, Byte), CType(54, Byte))
+		Color = System.Drawing.Color.FromArgb(255, 153, 255, 54)
 		' Each tick flips the lamp, so one full on/off cycle takes 200 ms.
 		m_BlinkTimer.Interval = 100
 		m_BlinkTimer.Enabled = False
@@ -193,7 +193,7 @@ Public Class LedBulb
 			glassPath.AddEllipse(glassRect)
 			Using b As Drawing2D.PathGradientBrush = New Drawing2D.PathGradientBrush(glassPath)
 				b.CenterColor = Color.FromArgb(180, 255, 255, 255)
-				b.SurroundColors = New Color() {System.Drawing.Color.FromArgb(CType(0, Byte), CType(255, Byte), CType(255, Byte), CType(255, Byte))}
+				b.SurroundColors = New Color() {System.Drawing.Color.FromArgb(0, 255, 255, 255)}
 				g.FillEllipse(b, glassRect)
 			End Using
 		End Using
@@ -202,7 +202,7 @@ Public Class LedBulb
 
 		If (m_On) Then
 			' The border is drawn only while lit.
-			Using borderPen As Pen = New Pen(Color.FromArgb(CType(85, Byte), Color.Black), 1)
+			Using borderPen As Pen = New Pen(Color.FromArgb(85, Color.Black), 1)
 				g.DrawEllipse(borderPen, circleRect)
 			End Using
 		End If
