@@ -1416,11 +1416,7 @@ Public Class VELDANIA2000Connection
         If Not ReflectedPowerLedUpdatedEvent Is Nothing Then
             ' Decode the message
             Dim Args As New PowerLedEventArgs(Message.Parameters(0) - Constants.REFLECTED_POWER_LED_MESSAGE_LOWESTVALUE)
-
-            ' Test to see if anyone is subscribed to the ReflectedPowerLEDUpdated event
-            If Not ReflectedPowerLedUpdatedEvent Is Nothing Then
-                RaiseEvent ReflectedPowerLedUpdated(Me, Args)
-            End If
+            RaiseEvent ReflectedPowerLedUpdated(Me, Args)
         End If
 
 
@@ -1435,11 +1431,7 @@ Public Class VELDANIA2000Connection
         If Not ForwardPowerLedUpdatedEvent Is Nothing Then
             ' Decode the message
             Dim Args As New PowerLedEventArgs(Message.Parameters(0) - Constants.FORWARD_POWER_LED_MESSAGE_LOWESTVALUE)
-
-            ' Test to see if anyone is subscribed to the ForwardPowerLEDUpdated event
-            If Not ForwardPowerLedUpdatedEvent Is Nothing Then
-                RaiseEvent ForwardPowerLedUpdated(Me, Args)
-            End If
+            RaiseEvent ForwardPowerLedUpdated(Me, Args)
         End If
 
     End Sub
